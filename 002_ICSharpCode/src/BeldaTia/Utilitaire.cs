@@ -725,7 +725,7 @@ namespace BeldaTia
 		/// </summary>
 		/// <param name="ipValeur">chaine de caractère</param>
 		/// <returns>la chaine ipValeur à laquelle est ajouté un "\"</returns>
-		public static string AvecSlash(string ipValeur)
+		public static string AvecSlash(this string ipValeur)
 		{
 			if (ipValeur != null)
 			{
@@ -2011,7 +2011,7 @@ namespace BeldaTia
 			{
 				if (_encodageLatin == null)
 				{
-					_encodageLatin = Encoding.GetEncoding("ENCODAGE_LATIN");
+					_encodageLatin = Encoding.GetEncoding(28591);
 				}
 
 				return _encodageLatin;
@@ -2024,7 +2024,7 @@ namespace BeldaTia
 			{
 				if (_encodageLatin15 == null)
 				{
-					_encodageLatin15 = Encoding.GetEncoding("ENCODAGE_LATIN_15");
+					_encodageLatin15 = Encoding.GetEncoding(28605);
 				}
 
 				return _encodageLatin15;

@@ -1,0 +1,9 @@
+namespace BeldaTia
+{
+    /// <summary>
+    /// Classe de base des messages.
+    /// </summary>
+    public abstract class Message
+    {
+    }
+}
