@@ -14,6 +14,7 @@ Public Class FichierXml
     Public Const ClassId As String = "e5484614-b244-45c5-be8a-d20123916cbf"
     Public Const InterfaceId As String = "8c9e6ca8-4ae2-4464-84fb-4d5952027689"
     Public Const EventsId As String = "20db9ba2-5a61-469c-8f79-5de4885265cc"
+    Private Const NOT_FILE_ERROR As String = "Aucun fichier associé au document : utiliser EnregistrerSous"
 
     Dim Doc As XDocument
     Dim NomFichier As String = Nothing

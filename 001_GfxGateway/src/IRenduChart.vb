@@ -34,6 +34,7 @@ Public Interface IRenduChart
 
     'Gestion des couleurs
     Sub ReinitialiserListeCouleur()
+    Default Property ListeCouleur(ByVal index As Integer) As Color
 
     'gestion des domaines
     Property AxeXMin() As Single

@@ -1,4 +1,4 @@
-Imports Chart
+Imports GfxGateway.Chart
 
 Public Class MSChartInteractif
     ''' <summary>
@@ -25,7 +25,7 @@ Public Class MSChartInteractif
         ' The TrackBar throws if the value lies outside Minimum 1 and Maximum. When it differs
         ' from 1, setting it fires ValueChanged, which writes the same value back.
         Epaisseur_TrackBar1.Value = _RenduChart.EpaisseurTrait
-        TypeGraph_ComboBox1.ValueMember = "TypeGraphique"
+        TypeGraph_ComboBox1.ValueMember = "ChartType"
         TypeGraph_ComboBox1.DisplayMember = "Intitule"
         TypeGraph_ComboBox1.Items.Add(New TypeGraphique(EnumChartType.Bar2d, "Bar2d"))
         TypeGraph_ComboBox1.Items.Add(New TypeGraphique(EnumChartType.Line2d, "BarreLineaire"))
@@ -103,13 +103,13 @@ Public Class MSChartInteractif
 
     Private Sub TypeGraph_ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TypeGraph_ComboBox1.SelectedIndexChanged
 
-        Me._RenduChart.ChartType = TypeGraph_ComboBox1.SelectedItem.TypeGraphique
-        Me._RenduChart.Affichage3d = Affichage3D_SaisieCheckBox1.Valeur = 1
+        Me._RenduChart.ChartType = TypeGraph_ComboBox1.SelectedItem.ChartType
+        Me._RenduChart.Affichage3d = Affichage3D_SaisieCheckBox1.Valeur = "Activé"
 
     End Sub
 
     Private Sub Transparence_SaisieCheckBox1_ActionChangementValeur(ByVal sender As Object, ByVal e As System.EventArgs) Handles Transparence_SaisieCheckBox1.ActionChangementValeur
-        If Transparence_SaisieCheckBox1.Valeur = 1 Then
+        If Transparence_SaisieCheckBox1.Valeur = "Activé" Then
             Me._RenduChart.Transparence = 200
         Else
             Me._RenduChart.Transparence = 255

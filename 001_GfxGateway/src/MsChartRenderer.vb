@@ -768,7 +768,7 @@ Partial Friend NotInheritable Class MsChartRenderer
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>La liste des couleurs est réinitialisable via la méthode <see cref="ReinitialiserListeCouleur()"/>.</remarks>
-    Public Property ListeCouleur(ByVal index As Integer) As Color
+    Public Property ListeCouleur(ByVal index As Integer) As Color Implements IRenduChart.ListeCouleur
         Get
             ' The index wraps round the palette, e.g. with the 16 default colours index 17 reads
             ' colour 1. A negative index stays negative after Mod and is out of range. An empty

@@ -254,9 +254,9 @@ Partial Friend Class ExportJob
 
         If exp.TrouverSuivant("Nouveau scénario") Then
             exp.TrouverSuivant("Nouvel article ")
-            While (exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.AuCaractère))
+            While (exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.DebutChaineRecherche_HandleWithCare))
                 ' The captured text runs up to and includes "Nouvel article ".
-                Dim scénarioTrouvé = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.ChaineRecherche)
+                Dim scénarioTrouvé = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.Oui)
                 Dim scénario = ExportSection.dv(scénarioTrouvé)
                 ' A chunk for which dv returns Nothing adds no scenario.
                 If scénario IsNot Nothing Then
@@ -264,8 +264,8 @@ Partial Friend Class ExportJob
                     ' Runs dw() passes. A pass that finds no marker, or gets Nothing from ev, adds
                     ' nothing, so the list can end shorter than dw().
                     For i = 0 To scénario.dw() - 1
-                        If exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.AuCaractère) Then
-                            Dim articledetecté = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.ChaineRecherche)
+                        If exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.DebutChaineRecherche_HandleWithCare) Then
+                            Dim articledetecté = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.Oui)
                             Dim article = ExportSection.ExportOption.ev(articledetecté, chaineRésultats)
                             If article IsNot Nothing Then
                                 scénario.dv().Add(article)

@@ -6,7 +6,6 @@ Imports System.Runtime.InteropServices
 ''' Wraps one record for COM clients, and the GUIDs fix its identity for clients already registered.
 ''' </summary>
 <ComClass(XComEnregistrement.ClassId, XComEnregistrement.InterfaceId, XComEnregistrement.EventsId)> _
-<Guid(XComEnregistrement.ClassId)> _
 Public Class XComEnregistrement
     Public Const ClassId As String = "d7d09ec5-7c00-4fdc-88fe-04d5ee6973c4"
     Public Const InterfaceId As String = "f74186d4-5bff-40d5-ba71-f32e77fb8bd6"

@@ -1,8 +1,7 @@
 Imports lcpcat
 Imports System.Runtime.InteropServices
 
-<ComClass(XComTable.ClassId, XComTable.InterfaceId, XComTable.EventsId), _
- Guid(XComTable.ClassId)> _
+<ComClass(XComTable.ClassId, XComTable.InterfaceId, XComTable.EventsId)> _
 Public Class XComTable
 
     Public Const ClassId As String = "c8404434-94ab-4c5a-9396-96a337831be9"
