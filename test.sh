@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP="${MONO_IOMAP:-all}"
-dotnet build GfxGateway.slnx -nologo -v q
+dotnet build GfxGateway.slnx -nologo -v q -clp:ErrorsOnly
 runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 assemblies=$(ls -1 */tests/*/bin/Debug/net48/*.Tests.dll)
 log=$(mktemp)

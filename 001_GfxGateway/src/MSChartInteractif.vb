@@ -125,7 +125,9 @@ Public Class MSChartInteractif
     End Sub
 
     Private Sub Epaisseur_TrackBar1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Epaisseur_TrackBar1.ValueChanged
-        ' Runs for changes made in code as well as user drags.
+        ' Runs for changes made in code as well as user drags. Mono also raises it inside
+        ' InitializeComponent, before the chart is known.
+        If Me._RenduChart Is Nothing Then Exit Sub
         Me._RenduChart.EpaisseurTrait = Epaisseur_TrackBar1.Value
 
     End Sub

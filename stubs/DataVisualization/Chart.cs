@@ -203,8 +203,13 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
             if (!string.IsNullOrEmpty(zone.AxisY.Title))
             {
-                var format = new StringFormat(StringFormatFlags.DirectionVertical) { Alignment = zone.AxisY.TitleAlignment == StringAlignment.Far ? StringAlignment.Near : zone.AxisY.TitleAlignment == StringAlignment.Near ? StringAlignment.Far : StringAlignment.Center };
-                g.DrawString(zone.AxisY.Title, Font, Brushes.Black, new RectangleF(reste.X, trace.Y, Font.Height + 2, trace.Height), format);
+                // Drawn turned a quarter left; Far puts the title at the top of the axis.
+                var format = new StringFormat { Alignment = zone.AxisY.TitleAlignment };
+                GraphicsState etat = g.Save();
+                g.TranslateTransform(reste.X, trace.Bottom);
+                g.RotateTransform(-90);
+                g.DrawString(zone.AxisY.Title, Font, Brushes.Black, new RectangleF(0, 0, trace.Height, Font.Height + 2), format);
+                g.Restore(etat);
             }
         }
 
