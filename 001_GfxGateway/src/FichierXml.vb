@@ -79,7 +79,7 @@ Public Class FichierXml
         If obj Is Nothing Then
             Return Nothing
         Else
-            If TypeOf obj Is System.Collections.IEnumerable Then
+            If TypeOf obj Is System.Collections.IEnumerable AndAlso Not TypeOf obj Is String Then
                 'try to cast to enumerable (obj is a collection tyope of IList, IEnumerable, ICollecton, XElements, XAttributes etc) for usual path
                 Dim objColl = DirectCast(obj, System.Collections.IEnumerable)
                 ' Only the first match is used; an empty node set leaves the loop without
@@ -112,7 +112,7 @@ Public Class FichierXml
         If obj Is Nothing Then
             'do nothing (return nothing)
         Else
-            If TypeOf obj Is System.Collections.IEnumerable Then
+            If TypeOf obj Is System.Collections.IEnumerable AndAlso Not TypeOf obj Is String Then
                 'try to cast to enumerable (obj is a collection tyope of IList, IEnumerable, ICollecton, XElements, XAttributes etc) for usual path
                 Dim objColl = DirectCast(obj, System.Collections.IEnumerable)
                 For Each eachObj In objColl
