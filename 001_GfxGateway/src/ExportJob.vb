@@ -28,7 +28,13 @@ Partial Friend Class ExportJob
         Public Sub aq(ByVal ipUrl As String, ByRef opContenu As Byte(), ByRef opDerniereRequete As String)
             Using _Client As New WebClient()
                 _Client.BaseAddress = Environment.GetEnvironmentVariable(CstVariableAdresseBase)
-                opContenu = _Client.UploadValues(ipUrl, _Valeurs)
+                Try
+                    opContenu = _Client.UploadValues(ipUrl, _Valeurs)
+                Catch ex As WebException When ex.Response IsNot Nothing
+                    ' La réponse d'erreur libère sa connexion avant que l'erreur ne remonte.
+                    ex.Response.Close()
+                    Throw
+                End Try
             End Using
             _Valeurs.Clear()
             opDerniereRequete = ipUrl

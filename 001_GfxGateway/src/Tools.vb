@@ -679,7 +679,7 @@ Partial Public Class Tools
                     End If
             End Select
 
-            BeldaTia.Loggeur.Notifier("Réception du reporting à l'url {1}, OK, state = {0}", _Chrono)
+            BeldaTia.Loggeur.Notifier("Réception du reporting à l'url {1}, OK, state = {0}", _Chrono, _Url)
             Return _Reponse
         Catch ex As Exception
             Return ex.Message
@@ -766,6 +766,8 @@ Partial Public Class Tools
         End Try
 
         Dim _TypeContenu = _HttpResponse.ContentType
+        ' Closing the response frees its connection for the next call.
+        _HttpResponse.Close()
 
         opReponseString = _TypeContenu
     End Sub
