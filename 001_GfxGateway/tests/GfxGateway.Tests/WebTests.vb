@@ -100,7 +100,12 @@ Public Class WebTests
             Sub()
                 Using _Client = _Ecoute.AcceptTcpClient()
                     Dim _Flux = _Client.GetStream()
+                    ' La requête entière est lue (son corps suit l'attente du « 100 Continue ») avant la réponse.
                     _Flux.Read(New Byte(4095) {}, 0, 4096)
+                    Threading.Thread.Sleep(1000)
+                    While _Client.Available > 0
+                        _Flux.Read(New Byte(4095) {}, 0, 4096)
+                    End While
                     Dim _Octets = Text.Encoding.ASCII.GetBytes("pas une reponse HTTP" & vbCrLf & vbCrLf)
                     _Flux.Write(_Octets, 0, _Octets.Length)
                     ' Lit le reste de la requête jusqu'à sa fermeture, pour ne pas la couper avant sa lecture.
