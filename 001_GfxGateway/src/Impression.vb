@@ -1260,7 +1260,9 @@ compte_rendu_shell_erreur:
 					FileCopy(Fichier_travail, chemin_princ & "\temp_pag2.lot" & instance & Trim(Str(indice)) & ".tmp")
 					lcsIncludemediaFile = Trim(instance) & " " & Trim(Str(indice)) & " " & _
 					  Trim(LocalizedStrings.dj(1753414463)) & LocalizedStrings.dj(1753414439)
-					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile & ligneCommande & """"
+					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile & ligneCommande
+					' The closing quote only closes an open one: Mono refuses an unbalanced quote that Windows ignores.
+					If (cmd.Length - cmd.Replace("""", "").Length) Mod 2 = 1 Then cmd &= """"
 					shellpid = Shell(cmd, AppWinStyle.NormalFocus, lwaitShellFinish, -1)
 					If shellpid = 0 Then
 						AppelSpoolerDocx = 0
@@ -1297,7 +1299,9 @@ compte_rendu_shell_erreur:
 					ElseIf Trim(mode) = "gray_GenerationHTML" Then
 						lcsIncludemediaFile = lcsIncludemediaFile & " " & complement & LocalizedStrings.dj(1753412775)
 					End If
-					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile & """"
+					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile
+					' The closing quote only closes an open one: Mono refuses an unbalanced quote that Windows ignores.
+					If (cmd.Length - cmd.Replace("""", "").Length) Mod 2 = 1 Then cmd &= """"
 					shellpid = Shell(cmd, AppWinStyle.NormalFocus, lwaitShellFinish, -1)
 					If shellpid = 0 Then
 						AppelSpoolerDocx = 0

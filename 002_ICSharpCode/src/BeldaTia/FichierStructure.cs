@@ -35,7 +35,7 @@ namespace BeldaTia
         }
 
         /// <summary>
-        /// Ecrit le bloc à la position courante et passe au suivant.
+        /// Ecrit le bloc à la position courante et passe au suivant ; il est aussitôt visible dans le fichier.
         /// </summary>
         public void EcrireBloc(T ipBloc)
         {
@@ -51,6 +51,7 @@ namespace BeldaTia
                 Marshal.FreeHGlobal(memoire);
             }
             _Flux.Write(octets, 0, _TailleBloc);
+            _Flux.Flush();
         }
 
         /// <summary>
