@@ -99,17 +99,19 @@ namespace lcpui.Base
         protected override void OnVisibleChanged(EventArgs e)
         {
             base.OnVisibleChanged(e);
-            if (Visible && !_Charge && IsHandleCreated)
-            {
-                _Charge = true;
-                Load?.Invoke(this, EventArgs.Empty);
-            }
+            SignalerChargement();
         }
 
         protected override void OnHandleCreated(EventArgs e)
         {
             base.OnHandleCreated(e);
-            if (Visible && !_Charge)
+            SignalerChargement();
+        }
+
+        /// <summary>Raises Load once, the first time the panel is shown with a handle.</summary>
+        private void SignalerChargement()
+        {
+            if (Visible && IsHandleCreated && !_Charge)
             {
                 _Charge = true;
                 Load?.Invoke(this, EventArgs.Empty);
