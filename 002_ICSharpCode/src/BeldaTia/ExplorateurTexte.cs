@@ -112,14 +112,18 @@ namespace BeldaTia
         {
             bool trouve;
             int index;
+            if (position == 0)
+            {
+                return false;
+            }
             if (EstInsensibleCasse)
             {
-                // Searches backward from the cursor toward the start of the text.
-                index = texte.LastIndexOf(ipChaine, position, StringComparison.InvariantCultureIgnoreCase);
+                // Searches backward from the character before the cursor toward the start of the text.
+                index = texte.LastIndexOf(ipChaine, position - 1, StringComparison.InvariantCultureIgnoreCase);
             }
             else
             {
-                index = texte.LastIndexOf(ipChaine, position);
+                index = texte.LastIndexOf(ipChaine, position - 1);
             }
 
             if (index >= 0)

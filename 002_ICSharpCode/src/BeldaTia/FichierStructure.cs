@@ -43,6 +43,8 @@ namespace BeldaTia
             IntPtr memoire = Marshal.AllocHGlobal(_TailleBloc);
             try
             {
+                // Zeros first, so a field left empty is written as zeros.
+                Marshal.Copy(octets, 0, memoire, _TailleBloc);
                 Marshal.StructureToPtr(ipBloc, memoire, false);
                 Marshal.Copy(memoire, octets, 0, _TailleBloc);
             }

@@ -160,19 +160,10 @@ namespace BeldaTia
                             }
                         }
 
-                        long Lfsin = s.Length;
                         int Entier = 0;
-                        // Same buffer sizing as in Creer, using the length that the zip stream
-                        // reports for the current entry.
-                        if (Lfsin > 65536)
-                        {
-                            Entier = 65536;
-                        }
-                        else
-                        {
-                            Entier = Convert.ToInt32(Lfsin);
-                        }
-                        byte[] data = new byte[Entier];
+                        // The entry is read until its end in 64 KiB blocks: its announced length
+                        // may be unknown or 0 when its sizes follow its data.
+                        byte[] data = new byte[65536];
 
                         while (true)
                         {

@@ -219,14 +219,17 @@ namespace BeldaTia
 			// Calcul l'angle en radian
 			double theta = angle * Math.PI / 180.0;
 			// theta is not used after this; only lockedTheta, brought into [0, 2π), drives the
-			// quadrant tests. Angles at or above 360° are not reduced, so they fall through to the
-			// last branch.
+			// quadrant tests.
 			double lockedTheta = theta;
 
 			// Rendre positif l'angle
 			while (lockedTheta < 0.0)
 			{
 				lockedTheta += 2 * Math.PI;
+			}
+			while (lockedTheta >= 2 * Math.PI)
+			{
+				lockedTheta -= 2 * Math.PI;
 			}
 
 			double newWidth, newHeight;
@@ -563,7 +566,7 @@ namespace BeldaTia
 			string vSommeTousComposantsValeur = string.Empty;
 			if (ipTableau != null)
 			{
-				vSommeTousComposantsValeur = VersChaine(ipTableau, "," + ipSeparateurValeur, "," + ipSeparateurValeur, false);
+				vSommeTousComposantsValeur = VersChaine(ipTableau, ipSeparateurValeur + "{0}", "{0}", false);
 			}
 
 			return vSommeTousComposantsValeur;
@@ -949,9 +952,7 @@ namespace BeldaTia
 
 		public static bool CommenceParChiffre(string ipChaine1)
 		{
-			// The pattern has no anchor, so this is true when the string holds a digit anywhere,
-			// not only at its start.
-			return Regex.IsMatch(ipChaine1, "[0-9].*");
+			return Regex.IsMatch(ipChaine1, "^[0-9].*");
 		}
 
 		public static string FiltrerNomBalise(string ipValeur)
@@ -967,8 +968,7 @@ namespace BeldaTia
 
 			vResultat = Utilitaire.FiltrerChaineAlphaNumerique(vResultat, '_');
 
-			// A leading digit or "_" gets a "c" prefix. The test above matches any digit, so a
-			// name like "a1" also becomes "ca1".
+			// A leading digit or "_" gets a "c" prefix.
 			if (CommenceParChiffre(vResultat) || vResultat.StartsWith("_"))
 			{
 				vResultat = "c" + vResultat;
@@ -1024,8 +1024,8 @@ namespace BeldaTia
 		{
 			object vResultat = null;
 
-			// Every enum type is collapsed to Enum here. FullName then becomes "System.Enum",
-			// which has no case, so an enum target ends in the exception at the bottom.
+			// Every enum type is collapsed to Enum here, whose case parses into vTypeEnum.
+			Type vTypeEnum = ipTypeDemande;
 			if (ipTypeDemande.IsSubclassOf(typeof(Enum)))
 			{
 				ipTypeDemande = typeof(Enum);
@@ -1091,6 +1091,10 @@ namespace BeldaTia
 					vResultat = ipValeur;
 					break;
 
+				case "System.Enum":
+					vResultat = Enum.Parse(vTypeEnum, ipValeur, true);
+					break;
+
 				case "System.Drawing.Color":
 					Color vColor = ChaineVersCouleur(ipValeur);
 					vResultat = vColor;
@@ -1101,9 +1105,7 @@ namespace BeldaTia
 					Image vImage;
 					if (vSource.StartsWith("Image:"))
 					{
-						// Substring(4) drops 4 characters of the 6-character "Image:" prefix, so
-						// the resource key still begins with the last two.
-						vImage = (Image)ipResourceManager1.GetObject(vSource.Substring(4));
+						vImage = (Image)ipResourceManager1.GetObject(vSource.Substring(6));
 					}
 					else
 					{
@@ -1912,10 +1914,9 @@ namespace BeldaTia
 				{
 					try
 					{
-						// Convert.ChangeType receives typeof(T), not the underlying type. A
-						// Nullable T that is not int, double, float or an enum lands here, and a
-						// failed conversion is logged and returns the default.
-						return (T)Convert.ChangeType(ipValeur1, typeof(T));
+						// Convert.ChangeType receives the underlying type. A failed conversion is
+						// logged and returns the default.
+						return (T)Convert.ChangeType(ipValeur1, vTypeConvertir);
 					}
 					catch (Exception ex)
 					{
@@ -2081,9 +2082,7 @@ namespace BeldaTia
 					}
 
 					// The first-element format is used once; every later item uses the separator
-					// format. ConvertirTableauEnChaine passes ",;" for both, which String.Format
-					// reads as a format string with no placeholder, so the items themselves do not
-					// appear.
+					// format.
 					vFormat = ipFormatSeparateur;
 				}
 			}

@@ -11,7 +11,7 @@ namespace BeldaTia
         #region Méthode d'extension XElement
         /// <summary>
         /// Builds a path from the root down. The root segment is "//name"; every other segment is
-        /// "name[n]", n being the element's 1-based rank among same-named siblings. Only local
+        /// "/name[n]", n being the element's 1-based rank among same-named siblings. Only local
         /// names are used, so namespaces are dropped.
         /// </summary>
         public static string XPathRecupererChemin(this XElement ipXElement)
@@ -25,7 +25,7 @@ namespace BeldaTia
                 int lIndexPosition = e.IndexPosition();
                 string nom = e.Name.LocalName;
                 return lIndexPosition != -1 ?
-                    string.Format("{0}[{1}]", nom, lIndexPosition.ToString()) :
+                    string.Format("/{0}[{1}]", nom, lIndexPosition.ToString()) :
                     "//" + nom;
             };
 
@@ -144,9 +144,6 @@ namespace BeldaTia
             return null;
         }
 
-        /// <summary>
-        /// Unlike the XElement overload, an attribute as first result gives null here.
-        /// </summary>
         public static string XPathEvaluerString(this XDocument ipXDocument, string ipXPath)
         {
             if (ipXDocument == null) throw new ArgumentNullException(
@@ -163,6 +160,11 @@ namespace BeldaTia
                     XElement xElem = valeur as XElement;
                     if (xElem != null)
                         return xElem.Value;
+
+                    XAttribute attr = valeur as XAttribute;
+                    if (attr != null)
+                        return attr.Value;
+
                     return null;
                 }
 

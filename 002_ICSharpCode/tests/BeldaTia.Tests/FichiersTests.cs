@@ -41,6 +41,22 @@ namespace BeldaTia.Tests
 
             Assert.Equal("bonjour", File.ReadAllText(Path.Combine(sortie, "a.txt")));
             Assert.Equal(0, new FileInfo(Path.Combine(sortie, "b.zip")).Length);
+
+            // Sizes written after the data, as a streaming writer does.
+            var fluxContinu = new FluxSansPosition();
+            using (var flux = new ZipOutputStream(fluxContinu))
+            {
+                flux.PutNextEntry(new ZipEntry("continu.txt"));
+                flux.Write(new byte[] { 65, 66, 67 }, 0, 3);
+            }
+            File.WriteAllBytes(zip, fluxContinu.ToArray());
+            FichierZip.Extraire(zip, sortie, null);
+            Assert.Equal("ABC", File.ReadAllText(Path.Combine(sortie, "continu.txt")));
+        }
+
+        private class FluxSansPosition : MemoryStream
+        {
+            public override bool CanSeek => false;
         }
 
         [Fact]
@@ -85,7 +101,7 @@ namespace BeldaTia.Tests
         private struct Enregistrement
         {
             public short Type;
-            [MarshalAs(UnmanagedType.ByValArray, SizeConst = 4)]
+            [MarshalAs(UnmanagedType.ByValArray, SizeConst = 40)]
             public char[] Texte;
         }
 
@@ -96,10 +112,10 @@ namespace BeldaTia.Tests
             var fichier = new FichierStructure<Enregistrement>(chemin, FileMode.Create, FileAccess.ReadWrite);
             for (short i = 1; i <= 3; i++)
             {
-                fichier.EcrireBloc(new Enregistrement { Type = i, Texte = Utilitaire.VersTableauChar("b" + i, 4) });
+                fichier.EcrireBloc(new Enregistrement { Type = i, Texte = Utilitaire.VersTableauChar("b" + i, 40) });
             }
             Assert.Equal(3, fichier.NombreBloc);
-            Assert.Equal(3 * 6, new FileInfo(chemin).Length);
+            Assert.Equal(3 * 42, new FileInfo(chemin).Length);
 
             var lu = new Enregistrement();
             fichier.PositionBloc = 1;
@@ -109,6 +125,11 @@ namespace BeldaTia.Tests
             Assert.Equal(2, fichier.PositionBloc);
             fichier.PositionBloc = 3;
             Assert.False(fichier.LireBloc(ref lu));
+
+            fichier.EcrireBloc(new Enregistrement { Type = 4 });
+            fichier.PositionBloc = 3;
+            Assert.True(fichier.LireBloc(ref lu));
+            Assert.Equal(new char[40], lu.Texte);
             fichier.Fermer();
         }
 

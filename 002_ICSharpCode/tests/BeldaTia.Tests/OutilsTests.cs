@@ -58,15 +58,27 @@ namespace BeldaTia.Tests
             Assert.True(explorateur.TrouverPrecedent("="));
             Assert.Equal(16, explorateur.Position);
             Assert.Null(explorateur.RecupererJusquA("#"));
+
+            var arriere = new ExplorateurTexte("x,y,z");
+            arriere.TrouverSuivant("z");
+            Assert.True(arriere.TrouverPrecedent(","));
+            Assert.Equal(3, arriere.Position);
+            Assert.True(arriere.TrouverPrecedent(","));
+            Assert.Equal(1, arriere.Position);
+            Assert.False(arriere.TrouverPrecedent(","));
         }
 
         [Fact]
         public void XExtensionEtXTools_XPathSynchroEtMinuscules()
         {
-            var racine = XElement.Parse("<Lot><Ligne v='1'/><Ligne v='2'><Sous NomFichierSrc='s'/></Ligne></Lot>");
+            var document = XDocument.Parse("<Lot><Ligne v='1'/><Ligne v='2'><Sous NomFichierSrc='s'/></Ligne></Lot>");
+            XElement racine = document.Root;
             XElement seconde = racine.Elements("Ligne").Last();
 
-            Assert.Equal("//LotLigne[2]", seconde.XPathRecupererChemin());
+            Assert.Equal("//Lot/Ligne[2]", seconde.XPathRecupererChemin());
+            Assert.Same(seconde, document.XPathEvaluerXElement(seconde.XPathRecupererChemin()));
+            Assert.Equal("2", document.XPathEvaluerString("/Lot/Ligne[2]/@v"));
+            Assert.Equal(2, document.XPathEvaluerInt("/Lot/Ligne[2]/@v"));
             Assert.Equal(2, racine.XPathEvaluerInt("Ligne[2]/@v"));
             Assert.Equal(0.0, racine.XPathEvaluer("Ligne[9]/@v", 0.0));
             Assert.Null(racine.XPathEvaluerString("count(Ligne)"));
@@ -108,11 +120,27 @@ namespace BeldaTia.Tests
             Assert.Equal(new[] { "prog", "mon fichier.txt", "-v" }, Utilitaire.ExtraireArguments("prog \"mon fichier.txt\"  -v"));
             Assert.Equal(42, Utilitaire.Convertir("42", 0));
             Assert.Equal(-1, Utilitaire.Convertir("abc", -1));
+            Assert.Equal(true, Utilitaire.Convertir<bool?>("True", null));
+            Assert.Equal(5L, Utilitaire.Convertir<long?>("5", null));
+            Assert.False(Utilitaire.CommenceParChiffre("a1"));
+            Assert.Equal("Surface1", Utilitaire.FiltrerNomBalise("Surface1"));
+            Assert.Equal("c1a", Utilitaire.FiltrerNomBalise("1a"));
+
+            var format = new StringFormat();
+            Utilitaire.AssignerPropriete(format, "Alignment", "Center", null);
+            Assert.Equal(StringAlignment.Center, format.Alignment);
+            Assert.NotNull(Utilitaire.ParseValeurChaine(typeof(Image), "Image:logo", new Ressources(), true));
 
             double[,] grille = Utilitaire.ConvertirChaineEnTableau2Dimensions("1;2|3;4");
             Assert.Equal(4.0, grille[1, 1]);
             Assert.Equal("1;2|3;4", Utilitaire.ConvertirTableauEnChaine(new[,] { { 1, 2 }, { 3, 4 } }));
             Assert.Equal(new[] { 1.0, 0.0 }, Utilitaire.ConvertirChaineEnTableau1Dimension("1;x"));
+            Assert.Equal(new[] { 1.0, 2.5, 3.0 }, Utilitaire.ConvertirChaineEnTableau1Dimension(Utilitaire.ConvertirTableauEnChaine(new[] { 1, 2.5, 3 })));
+        }
+
+        private class Ressources : System.Resources.ResourceManager
+        {
+            public override object GetObject(string name) => name == "logo" ? new Bitmap(1, 1) : null;
         }
 
         [Fact]
@@ -141,6 +169,12 @@ namespace BeldaTia.Tests
 
             Assert.Equal(new Size(20, 10), Utilitaire.RedimensionnerImageParTailleMax(image, 20, 20).Size);
             Assert.Equal(new Size(112, 94), Utilitaire.EffectuerRotationImage(new Bitmap(100, 50), 30).Size);
+            var coin = new Bitmap(100, 50);
+            using (Graphics g = Graphics.FromImage(coin)) g.FillRectangle(Brushes.Blue, 0, 0, 20, 20);
+            Bitmap a30 = Utilitaire.EffectuerRotationImage(coin, 30), a390 = Utilitaire.EffectuerRotationImage(coin, 390);
+            for (int x = 0; x < a30.Width; x += 4)
+                for (int y = 0; y < a30.Height; y += 4)
+                    Assert.Equal(a30.GetPixel(x, y), a390.GetPixel(x, y));
             Color gris = Utilitaire.AppliquerFiltreImage(image, Utilitaire.EnumFiltreImage.GrisNtsc).GetPixel(5, 5);
             Assert.True(gris.R == gris.G && gris.G == gris.B);
             Assert.Equal(new Size(30, 15), Utilitaire.DeterminerTailleRedimensionnement(
