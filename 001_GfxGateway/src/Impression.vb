@@ -303,7 +303,7 @@ Public Class Impression
 		' Any non-zero level counts as still open.
 		If mNiveauChapitre Then
 			Dim chaine As String = ListeBalises()
-			Loggeur.NotifierErr("Chapitrage non fermé (encore à : " & mNiveauChapitre & ") - ('" & mDernierTitre & "', tag xml : '" & chaine)
+			Loggeur.NotifierErr("Chapitrage non fermé (encore à : {0}) - ('{1}', tag xml : '{2}", mNiveauChapitre, mDernierTitre, chaine)
 		Else
 			Loggeur.Notifier("Chapitrage OK (bien fermé)")
 		End If
@@ -314,8 +314,9 @@ Public Class Impression
 	''' run. Duplicate messages are kept once.
 	''' </summary>
 	Public Sub ajouterErreur(ByRef ipMessageErreur As String, Optional ByRef ipComplementInterne As String = Nothing)
-		If Not mListeErreur.Contains(ipMessageErreur) Then
-			mListeErreur.Add(ipMessageErreur)
+		Dim lMessage As String = ipMessageErreur & ipComplementInterne
+		If Not mListeErreur.Contains(lMessage) Then
+			mListeErreur.Add(lMessage)
 		End If
 	End Sub
 
@@ -338,6 +339,8 @@ Public Class Impression
 			Exit Function
 		End If
 
+		FermerTableauValeurCentre()
+		Tableau_Fin()
 		mBloc.Border = Convert.ToInt16(quel_cadre)
 		mBloc.Alignment = Convert.ToInt16(quel_alignement)
 		' For images, FontSize holds the width, Style2 999 marks the file for deletion, and Column
@@ -369,6 +372,7 @@ Public Class Impression
 		mBloc.Kind = 4
 		mFichierTravail.EcrireBloc(mBloc)
 		mNombreBloc = mNombreBloc + 1
+		Image = True
 	End Function
 
 	Public Function Document_Debut(Optional ipListeErreur As Specialized.StringCollection = Nothing,
@@ -436,8 +440,8 @@ Public Class Impression
 			' chapter, line, table or end of document.
 			mValeurCentreOuvert = True
 		End If
-		Tableau_Donnee(mLigneValeurCentre, 1, ipIntitule, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique, CST_imp_cadre.CST_IMP_cadre_Cadre_Entier, CST_imp_Style.cst_imp_style_neutre, CST_Imp_alignement.cst_imp_align_neutre, String.Empty, 0, -1)
-		Tableau_Donnee(mLigneValeurCentre, 2, ipValeur, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique, CST_imp_cadre.CST_IMP_cadre_Cadre_Entier, CST_imp_Style.cst_imp_style_neutre, CST_Imp_alignement.cst_imp_align_droite, ipExtra, 0, -1)
+		Tableau_Donnee(mLigneValeurCentre, 1, ipIntitule, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique, CST_imp_cadre.CST_IMP_cadre_Cadre_Entier, CST_imp_Style.cst_imp_style_neutre, CST_Imp_alignement.cst_imp_align_neutre, String.Empty, 0, mMargeIntituleCentre)
+		Tableau_Donnee(mLigneValeurCentre, 2, ipValeur, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique, CST_imp_cadre.CST_IMP_cadre_Cadre_Entier, CST_imp_Style.cst_imp_style_neutre, CST_Imp_alignement.cst_imp_align_droite, ipExtra, 0, mMargeValeurCentre)
 		mLigneValeurCentre = mLigneValeurCentre + 1
 	End Sub
 
@@ -480,7 +484,7 @@ Public Class Impression
 		If mUtiliserStylePourChapitre Then
 			If xmlTag <> String.Empty Then xmlTag &= " "
 			If ipAfficherNumerotation Then
-				xmlTag = LocalizedStrings.dj(1753415537) & mNiveauChapitre
+				xmlTag &= LocalizedStrings.dj(1753415537) & mNiveauChapitre
 			Else
 				xmlTag &= LocalizedStrings.dj(1753415527)
 			End If
@@ -644,6 +648,18 @@ Public Class Impression
 		Optional ByVal taille_tmp As Single = 0,
 		Optional ByVal X As Integer = -1)
 
+		' Data cells live at index (row - 1) * column count + column, with slot 0 kept for the
+		' table header. Example: with 3 columns, row 2 column 3 is slot 6. Asking for row 4 grows
+		' the array to 12 slots. Each new slot gets a blank 255-char Text so that Tableau_Fin can
+		' write every slot as a full record.
+		If indice_ligne * mNombreColonne > UBound(mTableauDonnees) Then
+			Dim indice As Integer = UBound(mTableauDonnees)
+			ReDim Preserve mTableauDonnees(indice_ligne * mNombreColonne) 'On agrandit quand un intercalaire est inseré
+			While indice < UBound(mTableauDonnees)
+				indice += 1
+				mTableauDonnees(indice).Text = Utilitaire.VersTableauChar(String.Empty, 255)
+			End While
+		End If
 		If quel_pagination = CST_Imp_pagination.CST_IMP_Pagination_neutre Then
 			' With neutral pagination the cell starts from whatever is already in its slot, so
 			' earlier settings carry over. Any other pagination starts from a fresh block with the
@@ -672,18 +688,6 @@ Public Class Impression
 		If cadre_tmp >= 0 Then mBloc.Border = Convert.ToInt16(cadre_tmp)
 
 		If X <> -1 Then mBloc.PosX = X
-		' Data cells live at index (row - 1) * column count + column, with slot 0 kept for the
-		' table header. Example: with 3 columns, row 2 column 3 is slot 6. Asking for row 4 grows
-		' the array to 12 slots. Each new slot gets a blank 255-char Text so that Tableau_Fin can
-		' write every slot as a full record.
-		If indice_ligne * mNombreColonne > UBound(mTableauDonnees) Then
-			Dim indice As Integer = UBound(mTableauDonnees)
-			ReDim Preserve mTableauDonnees(indice_ligne * mNombreColonne) 'On agrandit quand un intercalaire est inseré
-			While indice < UBound(mTableauDonnees)
-				indice += 1
-				mTableauDonnees(indice).Text = Utilitaire.VersTableauChar(String.Empty, 255)
-			End While
-		End If
 		mTableauDonnees((indice_ligne - 1) * mNombreColonne + indice_colonne) = mBloc
 	End Sub
 
@@ -784,7 +788,6 @@ Public Class Impression
 		ReDim mTableauTitres(0)
 		ReDim mTableauDonnees(0)
 		mTableauTitres(0) = mBloc
-		mTableauTitres(0).Text = Utilitaire.VersTableauChar(String.Empty, 255)
 		mTableauDonnees(0).Text = Utilitaire.VersTableauChar(String.Empty, 255)
 	End Sub
 
@@ -1222,8 +1225,8 @@ compte_rendu_shell_erreur:
 
 		If mode = "gray_docx" Then mode = "gray_InsertionFichierDocx"
 
-		' Only HTML generation makes Shell wait for the spooler to exit before returning.
-		Dim lwaitShellFinish As Boolean = (mode = "gray_GenerationHTML")
+		' HTML generation, or a caller that asks for it, makes Shell wait for the spooler to exit before returning.
+		Dim lwaitShellFinish As Boolean = (mode = "gray_GenerationHTML") Or attendreFin
 
 		On Error GoTo compte_rendu_shell_erreur
 		If Value = 1 Then

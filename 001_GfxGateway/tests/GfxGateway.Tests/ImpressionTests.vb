@@ -69,6 +69,7 @@ Public Class ImpressionTests
             _Liste.Add(_Bloc)
         End While
         _Fichier.Fermer()
+        File.Delete(_Copie)
         Return _Liste
     End Function
 
@@ -86,8 +87,11 @@ Public Class ImpressionTests
         _Imp.DefinirMargesValeur(Impression.enumNumColonne.colonne1, 0, 2000, 2500)
         _Imp.InsererValeur("Nom", "Dupont")
         _Imp.InsererValeur("Age", "42", String.Empty, Impression.enumNumColonne.colonne2)
+        _Imp.DefinirMargesValeurCentre(500, 7000)
         _Imp.InsererValeurCentre("Surface", "120", String.Empty)
         _Imp.InsererValeurCentre("Volume", "300", String.Empty)
+        Assert.True(_Imp.Image(_Image, 10, 20))
+        Assert.Equal({500, 7000, 500, 7000}, Blocs().Where(Function(b) b.Kind = 3).Select(Function(b) b.PosX).ToArray())
         _Imp.OuvrirChapitre("Intro", "intro")
         _Imp.Ligne_Texte("Texte du chapitre")
         _Imp.FermerChapitre("Intro")
@@ -96,17 +100,20 @@ Public Class ImpressionTests
         _Imp.Tableau_titre(1, 2, "Col B")
         _Imp.Tableau_Donnee(1, 1, "a1")
         _Imp.Tableau_Donnee(1, 2, "b1")
-        _Imp.Tableau_Fin()
         _Imp.Image(_Image, 10, 20)
         _Imp.Saut_ligne(100)
         _Imp.Saut_page()
         _Imp.InsererFichierDocx("/annexes/annexe.docx")
+        _Imp.OuvrirChapitre("Ouvert")
 
-        Dim _Lignes = Envoyer(_Imp)
+        ' Le spooler a rendu le document quand l'envoi revient.
+        Assert.True(_Imp.Document_Envoi(Impression.CST_Imp_type.CST_IMP_Word, True, ipAttendreFinExecutionSpooler:=True))
+        Dim _Lignes = File.ReadAllLines(_Rendu).Skip(3).ToArray()
+        File.Delete(_Rendu)
 
         Assert.Equal({"Nom : Dupont Age : 42", "[tableau]", "# colonnes 1 | colonnes 2", "| Surface | 120", "| Volume | 300", "",
-                      " - Intro", "Texte du chapitre", "[tableau]", "# Col A | Col B", "| a1 | b1",
-                      "[image] " & _Image, "", "[saut de page]", "[docx] /annexes/annexe.docx"}, _Lignes)
+                      "[image] " & _Image, " - Intro", "Texte du chapitre", "[tableau]", "# Col A | Col B", "| a1 | b1",
+                      "[image] " & _Image, "", "[saut de page]", "[docx] /annexes/annexe.docx", " - Ouvert"}, _Lignes)
         Assert.Equal({"F2GfxGateway01.tmp", "logo.png", "spoolergfx.exe", "temp_pag2.tmp"},
                      Directory.GetFiles(_Appli).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray())
     End Sub
@@ -144,23 +151,29 @@ Public Class ImpressionTests
 
         _Imp.FermerChapitre("en trop")
         Assert.Single(_Erreurs)
+
+        _Imp.UtiliserStylePourChapitre = True
+        _Imp.OuvrirChapitre("E", "e")
+        Assert.Equal("pgne 17534155371", Texte(Blocs().Last().FontName))
     End Sub
 
     <Fact>
     Public Sub LignesTableauxEtSauts_DecoupentAgrandissentEtFusionnent()
         Dim _Imp = Debuter()
         _Imp.Ligne_Texte(New String("a"c, 254) & ";" & New String("b"c, 300))
-        _Imp.Tableau_Creation(Impression.CST_Imp_pagination.cst_imp_pagination_Tableau, 2)
+        _Imp.Tableau_Creation(Impression.CST_Imp_pagination.cst_imp_pagination_Tableau, 2, -1, 7000)
         _Imp.Tableau_titre(1, 1, "T1")
         _Imp.Tableau_titre(1, 2, "T2", 3000)
+        _Imp.Tableau_Donnee(1, 1, "neutre", Impression.CST_Imp_pagination.CST_IMP_Pagination_neutre)
         _Imp.Tableau_Donnee(3, 2, "fin")
         _Imp.Saut_page()
         _Imp.Saut_page()
+        Assert.Equal("7000", Texte(Blocs().Single(Function(b) b.Kind = 2 AndAlso b.Column = 0).Text))
 
         Dim _Lignes = Envoyer(_Imp)
 
         Assert.Equal({New String("a"c, 254) & ";", ";" & New String("b"c, 254), New String("b"c, 46),
-                      "[tableau]", "# T1 | T2", "|  | ", "|  | ", "|  | fin", "[saut de page]"}, _Lignes)
+                      "[tableau]", "# T1 | T2", "| neutre | ", "|  | ", "|  | fin", "[saut de page]"}, _Lignes)
     End Sub
 
     <Fact>
@@ -210,8 +223,8 @@ Public Class ImpressionTests
     <Fact>
     Public Sub ImageAbsenteEtSpoolerUtilitaire_ErreurPlaceholderEtRetoursZero()
         Dim _Imp = Debuter()
-        _Imp.Image(Path.Combine(_Appli, "absente.png"), 0, 0)
-        Assert.Single(_Erreurs)
+        Assert.False(_Imp.Image(Path.Combine(_Appli, "absente.png"), 0, 0))
+        Assert.Equal("Le fichier image n'existe pas : """ & Path.Combine(_Appli, "absente.png") & """", _Erreurs.Cast(Of String).Single())
         _Erreurs.Clear()
         Assert.Equal({"???? image ????"}, Envoyer(_Imp))
 
