@@ -175,7 +175,7 @@ Public Class Chart
     End Sub
     ''' <summary>
     ''' Transposes the grid: a 2-column by 3-row input gives 3 columns of 2 rows. Row names come
-    ''' from the first column only, and only Nom, Valeur and EstExplose are carried over. Returns
+    ''' from the first column only, and only Nom, Valeur, ValeurEtiquette and EstExplose are carried over. Returns
     ''' Nothing for an empty list.
     ''' </summary>
     Private Function CloneListeColonnes(ByVal ipListeColonnes As List(Of Colonne)) As List(Of Colonne)
@@ -190,6 +190,7 @@ Public Class Chart
                     Dim mpLigneClone As New Ligne
                     mpLigneClone.Nom = ipListeColonnes(x).Nom
                     mpLigneClone.Valeur = ipListeColonnes(x).ListeLigne(i).Valeur
+                    mpLigneClone.ValeurEtiquette = ipListeColonnes(x).ListeLigne(i).ValeurEtiquette
                     mpLigneClone.EstExplose = ipListeColonnes(x).ListeLigne(i).EstExplose
                     mpColClone.ListeLigne.Add(mpLigneClone)
                 Next
@@ -210,18 +211,16 @@ Public Class Chart
                 mpEpaisseurTrait = 1
             End If
 
-            ' AndAlso binds tighter than OrElse, so Combination2d always gets the minimum
-            ' thickness. Line and step types are raised only when at or below it; with the
-            ' defaults, 1 becomes 3.
-            If mpEpaisseurTrait <= mpEpaisseurTraitMinRenduLigne AndAlso (mpChartType = EnumChartType.Line2d OrElse mpChartType = EnumChartType.Line3d OrElse mpChartType = EnumChartType.Step2d OrElse mpChartType = EnumChartType.Step3d) OrElse mpChartType = EnumChartType.Combination2d Then
+            ' Line, step and Combination2d types are raised to the minimum thickness only when
+            ' at or below it; with the defaults, 1 becomes 3.
+            If mpEpaisseurTrait <= mpEpaisseurTraitMinRenduLigne AndAlso (mpChartType = EnumChartType.Line2d OrElse mpChartType = EnumChartType.Line3d OrElse mpChartType = EnumChartType.Step2d OrElse mpChartType = EnumChartType.Step3d OrElse mpChartType = EnumChartType.Combination2d) Then
                 mpEpaisseurTrait = mpEpaisseurTraitMinRenduLigne
             End If
 
-            ' The transpose runs only when cell data changed since the last render. Resetting the
-            ' flag below stops a second render from swapping rows and columns back. The label
-            ' setters do not set the flag.
-            If mpEstDataChange And mpLigneColInverse = True Then
-                mpListeColonnes = CloneListeColonnes(mpListeColonnes)
+            ' A transposed copy is rendered; the grid stays as the host filled it.
+            Dim mpListeColonnesRendu As List(Of Colonne) = mpListeColonnes
+            If mpLigneColInverse = True Then
+                mpListeColonnesRendu = CloneListeColonnes(mpListeColonnes)
             End If
 
             mpEstDataChange = False
@@ -251,8 +250,11 @@ Public Class Chart
             If Me.mpXIntervalSurcharge.HasValue = True Then
                 mpRenduChart.DefinirIntervalleX(mpXIntervalSurcharge)
             End If
+            For Each mpAngle In mpAxeLibelleAngle
+                mpRenduChart.DefinirAngleAxeLibelle(mpAngle.Key, mpAngle.Value)
+            Next
 
-            Dim mpControl As System.Windows.Forms.Control = mpRenduChart.CreerChart(mpChartType, mpListeColonnes, mpListeChartFusion)
+            Dim mpControl As System.Windows.Forms.Control = mpRenduChart.CreerChart(mpChartType, mpListeColonnesRendu, mpListeChartFusion)
             mpControl.Width = ipLargeur
             mpControl.Height = ipHauteur
             Dim mpBmapp As Drawing.Bitmap

@@ -316,6 +316,10 @@ Partial Friend NotInheritable Class MsChartRenderer
 
             zone.AxisY.Title = Me._AxeYLibelle
             zone.AxisY.TitleAlignment = StringAlignment.Far
+            ' ChartArea.Axes lists X, Y, X2 and Y2 in the order of Chart.EnumAxe.
+            For Each angle In _LibelleXAngle
+                zone.Axes(angle.Key).LabelStyle.Angle = angle.Value
+            Next
 
             ' The stored initial tilt is applied through Inclinaison, so it is clamped to -90..90
             ' as well.

@@ -620,7 +620,7 @@ Partial Public Class Tools
                 ' Création d'un fichier temporaire au format ISO-8859-1
                 Dim _CheminFichierTemp = _CheminSousRep & "DADSU_R1WIN_" & DateTime.Now.ToString("ddHHmmss") & ".xml"
                 _Xml.Save(_CheminFichierTemp)
-                Dim _TexteDuFichier = IO.File.ReadAllText(_CheminFichierTemp)
+                Dim _TexteDuFichier = IO.File.ReadAllText(_CheminFichierTemp, BeldaTia.Utilitaire.EncodageLatin)
                 IO.File.WriteAllText(_CheminFichierTemp, _TexteDuFichier, New System.Text.UTF8Encoding(False))
 
                 ' Fichier clé 

@@ -1,7 +1,7 @@
 // Stand-in for MSChart's Chart control (System.Windows.Forms.DataVisualization), which Mono cannot draw.
 // A plain 2D drawing of the series in the control's paint: back colours, columns and bars (stacked and
 // 100 %), lines, steps, areas, points, pie/funnel/pyramid slices of one series, point labels, the
-// legend and the axis titles. No 3D and no smart-label placement.
+// legend, the axis titles and the axis labels (turned by their angle). No 3D and no smart-label placement.
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Drawing2D;
@@ -97,7 +97,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
             else
             {
-                Rectangle graphe = new Rectangle(trace.X + 40, trace.Y, trace.Width - 40, trace.Height - Font.Height - 6);
+                Rectangle graphe = new Rectangle(trace.X + 40, trace.Y, trace.Width - 40, trace.Height - HauteurLibellesX(g, zone, series) - 6);
                 if (graphe.Width <= 0 || graphe.Height <= 0) return;
                 if (zone.BackColor.A > 0) using (var fond = new SolidBrush(zone.BackColor)) g.FillRectangle(fond, graphe);
                 DessinerAxesEtSeries(g, zone, series, graphe);
@@ -273,6 +273,29 @@ namespace System.Windows.Forms.DataVisualization.Charting
             g.DrawString(texte, Font, Brushes.Black, centre.X - taille.Width / 2, centre.Y - taille.Height / 2);
         }
 
+        // Height taken below the plot by the category labels, turned or not.
+        private int HauteurLibellesX(Graphics g, ChartArea zone, List<Series> series)
+        {
+            double angle = zone.AxisX.LabelStyle.Angle * Math.PI / 180;
+            float largeur = series.SelectMany(s => s.Points).Select(p => g.MeasureString(p.AxisLabel ?? string.Empty, Font).Width).DefaultIfEmpty(0).Max();
+            return (int)Math.Ceiling(Math.Abs(Math.Sin(angle)) * largeur + Math.Abs(Math.Cos(angle)) * Font.Height);
+        }
+
+        // An axis label turned by its axis's label angle about the point where it meets the axis: it
+        // hangs below a horizontal axis (centred when not turned) and ends left of a vertical one.
+        private void DessinerLibelle(Graphics g, string texte, Axis axe, PointF ancre, bool axeVertical)
+        {
+            SizeF taille = g.MeasureString(texte, Font);
+            int angle = axe.LabelStyle.Angle;
+            GraphicsState etat = g.Save();
+            g.TranslateTransform(ancre.X, ancre.Y);
+            g.RotateTransform(angle);
+            float x = axeVertical || angle < 0 ? -taille.Width : angle > 0 ? 0 : -taille.Width / 2;
+            float y = axeVertical || angle != 0 ? -taille.Height / 2 : 0;
+            g.DrawString(texte, Font, Brushes.Black, x, y);
+            g.Restore(etat);
+        }
+
         private void DessinerAxesEtSeries(Graphics g, ChartArea zone, List<Series> series, Rectangle graphe)
         {
             int categories = series.Count == 0 ? 0 : series.Max(s => s.Points.Count);
@@ -323,8 +346,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
             {
                 double v = min + (max - min) * k / 4;
                 string texte = v.ToString("G4");
-                if (horizontal) g.DrawString(texte, Font, Brushes.Black, valeurVersPixel(v) - 8, graphe.Bottom + 2);
-                else g.DrawString(texte, Font, Brushes.Black, graphe.X - g.MeasureString(texte, Font).Width - 2, valeurVersPixel(v) - Font.Height / 2f);
+                if (horizontal) DessinerLibelle(g, texte, zone.AxisY, new PointF(valeurVersPixel(v), graphe.Bottom + 2), false);
+                else DessinerLibelle(g, texte, zone.AxisY, new PointF(graphe.X - 2, valeurVersPixel(v)), true);
             }
             int pas = zone.AxisX.Interval > 0 ? (int)zone.AxisX.Interval : 1;
             if (series.Count > 0 && !xy)
@@ -333,9 +356,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 {
                     DataPoint p = series.First(s => s.Points.Count > i).Points[i];
                     string texte = p.AxisLabel ?? string.Empty;
-                    SizeF taille = g.MeasureString(texte, Font);
-                    if (horizontal) g.DrawString(texte, Font, Brushes.Black, graphe.X - taille.Width - 2, categorieVersPixel(i) - taille.Height / 2);
-                    else g.DrawString(texte, Font, Brushes.Black, categorieVersPixel(i) - taille.Width / 2, graphe.Bottom + 2);
+                    if (horizontal) DessinerLibelle(g, texte, zone.AxisX, new PointF(graphe.X - 2, categorieVersPixel(i)), true);
+                    else DessinerLibelle(g, texte, zone.AxisX, new PointF(categorieVersPixel(i), graphe.Bottom + 2), false);
                 }
             }
 

@@ -95,14 +95,23 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public StringAlignment TitleAlignment { get; set; } = StringAlignment.Center;
         public bool IsLabelAutoFit { get; set; } = true;
         public LabelAutoFitStyles LabelAutoFitStyle { get; set; }
+        public LabelStyle LabelStyle { get; } = new LabelStyle();
+    }
+
+    public class LabelStyle
+    {
+        // Degrees, clockwise.
+        public int Angle { get; set; }
     }
 
     public class ChartArea
     {
         public Color BackColor { get; set; }
         public ChartArea3DStyle Area3DStyle { get; } = new ChartArea3DStyle();
-        public Axis AxisX { get; } = new Axis();
-        public Axis AxisY { get; } = new Axis();
+        // X, Y, X2 and Y2; the secondary axes are not drawn.
+        public Axis[] Axes { get; } = { new Axis(), new Axis(), new Axis(), new Axis() };
+        public Axis AxisX => Axes[0];
+        public Axis AxisY => Axes[1];
     }
 
     public class SmartLabelStyle

@@ -6,7 +6,8 @@
 //   with a key and a document that parses, a small PDF naming the root element and its element
 //   count; otherwise an XML message with a Libelle attribute and a CodeRetour element;
 // - anything else: 404.
-// Each request is written on the standard output as "<method> <path and query>".
+// Each request is written on the standard output as "<method> <path and query>", and each reporting
+// document read as "reporting <key> <its text, URL-escaped>".
 using System;
 using System.IO;
 using System.IO.Compression;
@@ -98,7 +99,10 @@ namespace ServeurWeb
                 else if (document == null)
                     EnvoyerMessage(contexte, "Document illisible", "DOCUMENT_ILLISIBLE");
                 else
+                {
+                    Console.WriteLine("reporting " + cle + " " + Uri.EscapeDataString(document.Root.Value));
                     Envoyer(contexte, "application/pdf", Pdf(string.Format("Racine {0}, {1} elements", document.Root.Name.LocalName, document.Descendants().Count())));
+                }
             }
             else
             {

@@ -3,6 +3,7 @@
 using System;
 using System.Drawing;
 using System.Drawing.Drawing2D;
+using System.Threading;
 using System.Windows.Forms;
 
 namespace lcpui
@@ -38,15 +39,20 @@ namespace lcpui
         }
     }
 
-    /// <summary>A small non-modal window showing a wait message.</summary>
+    /// <summary>
+    /// A small non-modal window showing a wait message. It runs its own message loop on its own
+    /// thread, since the host may work without pumping messages while it is shown.
+    /// </summary>
     public static class Attente
     {
         private static Form _Fenetre;
+        private static Thread _Fil;
 
+        /// <summary>Returns once the message is drawn.</summary>
         public static void Demarrer(IWin32Window ipProprietaire, string ipMessage)
         {
             Arreter();
-            _Fenetre = new Form
+            var fenetre = new Form
             {
                 FormBorderStyle = FormBorderStyle.FixedToolWindow,
                 StartPosition = FormStartPosition.CenterScreen,
@@ -55,16 +61,31 @@ namespace lcpui
                 Size = new Size(320, 90),
                 Text = string.Empty
             };
-            _Fenetre.Controls.Add(new Label { Text = ipMessage, Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter });
-            if (ipProprietaire != null) _Fenetre.Show(ipProprietaire); else _Fenetre.Show();
-            _Fenetre.Refresh();
+            var message = new Label { Text = ipMessage, Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter };
+            fenetre.Controls.Add(message);
+            var affiche = new ManualResetEvent(false);
+            // Set once the paint that draws the message is over and its drawing sent to the screen.
+            message.Paint += (s, e) => message.BeginInvoke((Action)(() => affiche.Set()));
+            _Fil = new Thread(() =>
+            {
+                if (ipProprietaire != null) fenetre.Show(ipProprietaire); else fenetre.Show();
+                Application.Run(fenetre);
+                // Hands the window's removal on to the display before Arreter returns.
+                Application.DoEvents();
+            }) { IsBackground = true };
+            _Fil.SetApartmentState(ApartmentState.STA);
+            _Fenetre = fenetre;
+            _Fil.Start();
+            affiche.WaitOne(5000);
         }
 
+        /// <summary>Returns once the window is gone.</summary>
         public static void Arreter()
         {
             if (_Fenetre != null)
             {
-                _Fenetre.Close();
+                _Fenetre.Invoke((Action)_Fenetre.Close);
+                _Fil.Join();
                 _Fenetre.Dispose();
                 _Fenetre = null;
             }
@@ -168,7 +189,8 @@ namespace lcpui.Interface
         {
             Controls.Add(_Intitule);
             Controls.Add(_Case);
-            _Case.CheckedChanged += (s, e) => ActionChangementValeur?.Invoke(this, EventArgs.Empty);
+            // Raised on the user's toggle only, not when Valeur is set in code.
+            _Case.Click += (s, e) => ActionChangementValeur?.Invoke(this, EventArgs.Empty);
         }
 
         public string ThemeDesc { get; set; }

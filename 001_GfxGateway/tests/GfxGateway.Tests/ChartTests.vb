@@ -94,6 +94,8 @@ Public Class ChartTests
         _Chart.AxeYMax = 20
         _Chart.AxeXLibelle = "Abscisses"
         _Chart.DefinirIntervalleX(2)
+        _Chart.DefinirAngleAxeLibelle(Chart.EnumAxe.AxeX1, -45)
+        _Chart.DefinirAngleAxeLibelle(Chart.EnumAxe.AxeY1, 30)
 
         Dim _Image = Sauver(_Chart, "fonds")
 
@@ -104,6 +106,8 @@ Public Class ChartTests
         Assert.Equal(20.0, _Zone.AxisY.Maximum)
         Assert.Equal(2.0, _Zone.AxisX.Interval)
         Assert.Equal("Abscisses", _Zone.AxisX.Title)
+        Assert.Equal(-45, _Zone.AxisX.LabelStyle.Angle)
+        Assert.Equal(30, _Zone.AxisY.LabelStyle.Angle)
     End Sub
 
     <Fact>
@@ -112,6 +116,8 @@ Public Class ChartTests
         _Chart.Column = 2
         _Chart.Row = 3
         _Chart.EstExplose = True
+        _Chart.DataLabel = "six"
+        _Chart.AffichageIntitule = Chart.EnumAffichageIntitule.Interieur
 
         Sauver(_Chart, "tarte")
 
@@ -120,10 +126,15 @@ Public Class ChartTests
         Assert.Equal({"L1", "L2", "L3"}, _Series.Select(Function(s) s.LegendText).ToArray())
         Assert.Equal({3.0, 6.0}, _Series(2).Points.Select(Function(p) p.YValues(0)).ToArray())
         Assert.Equal("True", _Series(2).Points(1).GetCustomProperty("Exploded"))
+        Assert.Equal("six", _Series(2).Points(1).Label)
         Assert.True(_Chart.LigneColInverse)
-        ' Un second rendu sans nouvelle donnée ne retranspose pas.
+        ' Une cellule posée après le rendu adresse la grille de l'hôte, que le rendu suivant transpose encore.
+        _Chart.Column = 2
+        _Chart.Row = 1
+        _Chart.Data = 60
         Sauver(_Chart, "tarte2")
         Assert.Equal(3, Rendu(_Chart).Series.Count)
+        Assert.Equal({1.0, 60.0}, Rendu(_Chart).Series(0).Points.Select(Function(p) p.YValues(0)).ToArray())
     End Sub
 
     <Fact>
@@ -176,7 +187,7 @@ Public Class ChartTests
         Dim _Epaisse = CreerChart(Chart.EnumChartType.Step2d, {{1, 2}})
         _Epaisse.EpaisseurTrait = 6
         Dim _Combinaison = CreerChart(Chart.EnumChartType.Combination2d, {{1, 2}})
-        _Combinaison.EpaisseurTrait = 6
+        _Combinaison.EpaisseurTrait = 8
         Dim _Barres = CreerChart(Chart.EnumChartType.Bar2d, {{1, 2}})
         Dim _Tarte = CreerChart(Chart.EnumChartType.Pie2dVb6, {{1, 2}})
         _Tarte.EpaisseurTrait = 5
@@ -184,7 +195,8 @@ Public Class ChartTests
             Sauver(_c, Guid.NewGuid().ToString("N"))
         Next
         Assert.Equal(6, _Epaisse.EpaisseurTrait)
-        Assert.Equal(3, _Combinaison.EpaisseurTrait)
+        Assert.Equal(8, _Combinaison.EpaisseurTrait)
+        Assert.Equal(8, Rendu(_Combinaison).Series(0).BorderWidth)
         Assert.Equal(1, _Barres.EpaisseurTrait)
         Assert.Equal(1, _Tarte.EpaisseurTrait)
     End Sub
@@ -230,21 +242,29 @@ Public Class ChartTests
         GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ipControle, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>Coche ou décoche la case d'une saisie comme le ferait l'utilisateur.</summary>
+    Private Shared Sub Basculer(ByVal ipSaisie As Windows.Forms.Control)
+        Cliquer(ipSaisie.Controls.OfType(Of Windows.Forms.CheckBox)().Single())
+    End Sub
+
     <Fact>
     Public Sub FenetreInteractive_SesControlesModifientLeGraphique()
         Dim _Chart = CreerChart(Chart.EnumChartType.Bar2d, {{3, 7}, {4, 2}})
+        _Chart.Transparence = 100
         Sauver(_Chart, "fenetre")
         Dim _Rendu = _Chart.GetRenderer()
 
         Using _Fenetre As New MSChartInteractif(_Rendu)
             _Fenetre.Show()
             Assert.Same(_Fenetre.Chart_Panel1, _Rendu.Control.Parent)
-            _Fenetre.Legende_SaisieCheckBox1.Valeur = True
-            _Fenetre.Affichage3D_SaisieCheckBox1.Valeur = True
-            _Fenetre.Transparence_SaisieCheckBox1.Valeur = True
+            ' L'ouverture ne change rien ; seul l'utilisateur bascule les cases.
+            Assert.Equal(100, _Rendu.Transparence)
+            Basculer(_Fenetre.Legende_SaisieCheckBox1)
+            Basculer(_Fenetre.Affichage3D_SaisieCheckBox1)
+            Basculer(_Fenetre.Transparence_SaisieCheckBox1)
             _Fenetre.Epaisseur_TrackBar1.Value = 4
             Assert.True(_Rendu.AffichageLegende)
-            Assert.Equal(200, _Rendu.Transparence)
+            Assert.Equal(255, _Rendu.Transparence)
             Assert.Equal(4, _Rendu.EpaisseurTrait)
 
             _Fenetre.TypeGraph_ComboBox1.SelectedIndex = 1
@@ -258,8 +278,8 @@ Public Class ChartTests
             Assert.Equal(_Inclinaison + 15, _Rendu.Inclinaison)
             Assert.Equal(15, _Rendu.Rotation)
 
-            _Fenetre.Transparence_SaisieCheckBox1.Valeur = "Désactivé"
-            Assert.Equal(255, _Rendu.Transparence)
+            Basculer(_Fenetre.Transparence_SaisieCheckBox1)
+            Assert.Equal(200, _Rendu.Transparence)
             Cliquer(_Fenetre.Valider_BaseLabel)
         End Using
         Assert.Null(_Rendu.Control.Parent)

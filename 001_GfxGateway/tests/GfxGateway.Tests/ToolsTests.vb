@@ -143,14 +143,26 @@ Public Class ToolsTests
 
     <Fact>
     Public Sub Attente_AfficheLeMessagePuisSeFerme()
+        ' Comme un hôte COM, le test ne traite aucun message : la fenêtre est à l'écran au retour, puis en disparaît.
         _Tools.AfficherAttente("Patientez")
         Dim _Fenetre = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Single()
         Assert.True(_Fenetre.Visible)
         Assert.Equal("Patientez", _Fenetre.Controls(0).Text)
+        Dim _Cadre = _Fenetre.Bounds, _Fond = _Fenetre.BackColor.ToArgb()
+        Assert.Equal(_Fond, Ecran(_Cadre).GetPixel(_Cadre.Width \ 2, _Cadre.Height - 8).ToArgb())
 
         _Tools.MasquerAttente()
         Assert.Empty(Windows.Forms.Application.OpenForms)
+        Assert.NotEqual(_Fond, Ecran(_Cadre).GetPixel(_Cadre.Width \ 2, _Cadre.Height - 8).ToArgb())
     End Sub
+
+    Private Shared Function Ecran(ByVal ipCadre As Rectangle) As Bitmap
+        Dim _Image As New Bitmap(ipCadre.Width, ipCadre.Height)
+        Using _Graphique = Graphics.FromImage(_Image)
+            _Graphique.CopyFromScreen(ipCadre.Location, Point.Empty, ipCadre.Size)
+        End Using
+        Return _Image
+    End Function
 
     <Fact>
     Public Sub AjouterPoint_VaALaPremiereSerieDeCeLibelleExact()

@@ -68,6 +68,9 @@ Public Class WebTests
         Next
         Assert.True(_Serveur.ARecu("POST /reporting?cle=CLE1&graphique=true"))
         Assert.True(_Serveur.ARecu("POST /reporting?graphique=false"))
+        ' Les deux modes transmettent le texte accentué tel quel.
+        Assert.True(_Serveur.ARecu("reporting CLE1 " & Uri.EscapeDataString("é")))
+        Assert.True(_Serveur.ARecu("reporting CLE2 " & Uri.EscapeDataString("é")))
     End Sub
 
     <Fact>
