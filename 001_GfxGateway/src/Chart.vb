@@ -28,7 +28,6 @@ Public Class Chart
     Dim mpColumnLabel As String
     Dim mpRowLabel As String
     Dim mpData As Double
-    Dim mpEstDataChange As Boolean = False
     Dim mpEstExplose As Boolean
     Dim mpBackColor As Integer = 16777215
     Dim mpCouleurFond As Drawing.Color
@@ -223,7 +222,6 @@ Public Class Chart
                 mpListeColonnesRendu = CloneListeColonnes(mpListeColonnes)
             End If
 
-            mpEstDataChange = False
             mpRenduChart.AffichageLegende = Me.ShowLegend
             mpRenduChart.BackColor = Me.mpCouleurFond
             mpRenduChart.BackColorGraph = Me.mpBackColorGraph
@@ -465,21 +463,18 @@ Public Class Chart
             ' The getter returns the last value assigned, not the value of the cell now in focus.
             mpData = Value
             mpListeColonnes(mpColFocusIndex).ListeLigne(mpLignFocusIndex).Valeur = mpData
-            mpEstDataChange = True
         End Set
     End Property
 
     Public WriteOnly Property DataX() As Double
         Set(ByVal Value As Double)
             Me.mpListeColonnes.Item(mpColFocusIndex).ListeLigne.Item(mpLignFocusIndex).ValeurX = Value
-            mpEstDataChange = True
         End Set
     End Property
 
     Public WriteOnly Property DataLabel() As String
         Set(ByVal Value As String)
             Me.mpListeColonnes.Item(mpColFocusIndex).ListeLigne.Item(mpLignFocusIndex).ValeurEtiquette = Value
-            mpEstDataChange = True
         End Set
     End Property
     Property EstExplose() As Boolean
@@ -489,7 +484,6 @@ Public Class Chart
         Set(ByVal Value As Boolean)
             mpEstExplose = Value
             mpListeColonnes(mpColFocusIndex).ListeLigne(mpLignFocusIndex).EstExplose = mpEstExplose
-            mpEstDataChange = True
         End Set
     End Property
 
