@@ -415,14 +415,14 @@ Public Class FichierXml
         Dim ltsXElement As New List(Of XElement)
 
         'loop over each element of the root
-        For Each xel As XElement In Doc.Elements
+        For Each xel As XElement In Doc.Root.Elements
             If String.IsNullOrEmpty(xel.Name.Namespace.NamespaceName) = False Then
                 ltsXElement.Add(xel) 'elements of the root tree
             Else
                 'search in attributes of the root
                 For Each xattr As XAttribute In Doc.Root.Attributes
-                    If String.IsNullOrEmpty(xattr.Name.Namespace.NamespaceName) = False Then
-                        ltsXAttributes.Add(xattr) 'attributes of the root element
+                    If String.IsNullOrEmpty(xattr.Name.Namespace.NamespaceName) = False AndAlso Not ltsXAttributes.Contains(xattr) Then
+                        ltsXAttributes.Add(xattr) 'attributes of the root element, listed once for all the children
                     End If
                 Next 'attribut loop
             End If 'test if qualified name (ie with namespace)

@@ -79,5 +79,11 @@ Public Class FichierXmlTests
         _Relu.Fermer()
         _Relu.OuvrirFichier(_Chemin)
         Assert.Equal("Z", _Relu.LireValeur("livre/titre"))
+
+        ' Une racine dans un espace de noms reste ; ses enfants qualifiés et ses attributs qualifiés partent.
+        Dim _Qualifie As New FichierXml
+        _Qualifie.OuvrirChaineXml("<r:Racine xmlns:r=""urn:r"" r:a=""1""><r:A/><B/><C/></r:Racine>")
+        _Qualifie.SupprimerElementOuAttributAvecEspaceNom()
+        Assert.Equal("<Racine xmlns=""urn:r""><B xmlns="""" /><C xmlns="""" /></Racine>", _Qualifie.Contenu)
     End Sub
 End Class
