@@ -163,7 +163,7 @@ namespace BeldaTia
         }
 
         #region Pinvoke and Structs
-        [DllImport("shell32.dll")]
+        [DllImport("shell32.dll", CharSet = CharSet.Unicode)]
         static extern int SHFileOperation(ref SHFILEOPSTRUCT FileOp);
 
 
@@ -179,21 +179,21 @@ namespace BeldaTia
 
 
         /// <summary>
-        /// pFrom, pTo and the progress title are marshalled as ANSI strings, so path characters
-        /// outside the current code page do not survive the call.
+        /// pFrom, pTo and the progress title are marshalled as UTF-16 strings for the Unicode
+        /// entry point, so any path character survives the call.
         /// </summary>
         private struct SHFILEOPSTRUCT
         {
             public IntPtr hwnd;
             public FileFuncFlags wFunc;
-            [MarshalAs(UnmanagedType.LPStr)]
+            [MarshalAs(UnmanagedType.LPWStr)]
             public string pFrom;
-            [MarshalAs(UnmanagedType.LPStr)]
+            [MarshalAs(UnmanagedType.LPWStr)]
             public string pTo;
             public FILEOP_FLAGS fFlags;
             public bool fAnyOperationsAborted;
             public IntPtr hNameMappings;
-            [MarshalAs(UnmanagedType.LPStr)]
+            [MarshalAs(UnmanagedType.LPWStr)]
             public string lpszProgressTitle;
         }
 
@@ -300,7 +300,7 @@ namespace BeldaTia
     public class SafeFindFileHandle : SafeHandleZeroOrMinusOneIsInvalid
     {
         [DllImport("kernel32.dll", SetLastError = true)]
-        private static extern bool FindClose(SafeHandle hFindFile);
+        private static extern bool FindClose(IntPtr hFindFile);
 
 
         /// <summary>Constructor.</summary>
@@ -310,7 +310,7 @@ namespace BeldaTia
         }
         protected override bool ReleaseHandle()
         {
-            return FindClose(this);
+            return FindClose(handle);
         }
     }
 

@@ -140,10 +140,10 @@ namespace BeldaTia
                         {
                             streamWriter = File.Create(FileToSave);
                         }
-                        catch (IOException exIO)
+                        catch (UnauthorizedAccessException exIO)
                         {
-                            // Create fails on a read-only file, so the attribute is cleared and
-                            // the file deleted before one retry; any other IOException propagates.
+                            // Create is denied on a read-only file, so the attribute is cleared and
+                            // the file deleted before one retry; any other denial propagates.
                             FileInfo fi = new FileInfo(FileToSave);
                             if (fi.Exists && fi.IsReadOnly)
                             {

@@ -161,9 +161,10 @@ namespace BeldaTia
                     // Ecriture des log dans un fichier texte
                     try
                     {
-                        StreamWriter sw = new StreamWriter(fichierLog, true, Utilitaire.EncodageLatin);
-                        sw.WriteLine(ipMessage);
-                        sw.Close();
+                        using (StreamWriter sw = new StreamWriter(fichierLog, true, Utilitaire.EncodageLatin))
+                        {
+                            sw.WriteLine(ipMessage);
+                        }
                     }
                     catch
                     {

@@ -191,8 +191,8 @@ namespace BeldaTia
 			//Dessiner l'image sur une autre image positionné en 0,0
 			monGraphique.DrawImage(ipOriginal, new Rectangle(0, 0, ipOriginal.Width, ipOriginal.Height), 0, 0, ipOriginal.Width, ipOriginal.Height, GraphicsUnit.Pixel, monImageAttribut);
 
-			// The ImageAttributes object is not disposed, and the Graphics is not released if
-			// DrawImage throws. The caller owns the returned bitmap.
+			// The Graphics is not released if DrawImage throws. The caller owns the returned bitmap.
+			monImageAttribut.Dispose();
 			monGraphique.Dispose();
 			//On retourne le résultat
 			return sortie;
@@ -321,8 +321,8 @@ namespace BeldaTia
 		/// <returns></returns>
 		public static string RemplacerChaine(string ipContenu, string ipRecherche, string ipRemplacement)
 		{
-			// Passing true here selects the case-insensitive branch of the overload below.
-			return RemplacerChaine(ipContenu, ipRecherche, ipRemplacement, true);
+			// The search here ignores case.
+			return RemplacerChaine(ipContenu, ipRecherche, ipRemplacement, false);
 		}
 
 		/// <summary>
@@ -338,11 +338,10 @@ namespace BeldaTia
 			int position = 0;
 			while (true)
 			{
-				if (ipSensibleCasse)
+				if (!ipSensibleCasse)
 				{
-					// When ipSensibleCasse is true the search ignores case (OrdinalIgnoreCase);
-					// when false it uses the culture-sensitive, case-sensitive IndexOf. The flag
-					// name reads the other way round, so callers must go by this behaviour.
+					// When ipSensibleCasse is false the search ignores case (OrdinalIgnoreCase);
+					// when true it uses the culture-sensitive, case-sensitive IndexOf.
 					position = ipChaine.IndexOf(ipChaineRecherche, position, ipChaine.Length - position, StringComparison.OrdinalIgnoreCase);
 				}
 				else
@@ -1277,13 +1276,12 @@ namespace BeldaTia
 			{
 				vPos2 = ipChainePrincipale1.LastIndexOf(ipChaine2);
 				// null is returned when either boundary is missing or the closing one does not
-				// come after the opening one.
-				if (vPos2 > vPos1)
+				// come after the end of the opening one.
+				if (vPos2 >= vPos1 + ipChaine1.Length)
 				{
-					// The start is vPos1 + 1, which assumes ipChaine1 is one character long. The
-					// end uses the last occurrence of ipChaine2, so "a[b]c]" between "[" and "]"
-					// gives "b]c".
-					vLuEntre = ipChainePrincipale1.Substring(vPos1 + 1, vPos2 - vPos1 - 1);
+					// The text starts after the whole opening boundary. The end uses the last
+					// occurrence of ipChaine2, so "a[b]c]" between "[" and "]" gives "b]c".
+					vLuEntre = ipChainePrincipale1.Substring(vPos1 + ipChaine1.Length, vPos2 - vPos1 - ipChaine1.Length);
 				}
 			}
 
@@ -1407,7 +1405,10 @@ namespace BeldaTia
 		{
 			// The path is lowercased first so that two paths that differ only in case give the
 			// same hash.
-			return Utilitaire.GenererHachage(ipNomChemin1.ToLower(), MD5.Create());
+			using (MD5 md5 = MD5.Create())
+			{
+				return Utilitaire.GenererHachage(ipNomChemin1.ToLower(), md5);
+			}
 		}
 
 		public static string[] ExtraireArguments(string ipLigneCommande)
@@ -1763,11 +1764,10 @@ namespace BeldaTia
 		/// <returns></returns>
 		public static string[] LireTouteLigneFichier(string ipCheminFichier, Encoding ipEncoding, bool ipOuvertureFichierEnAccesLectureEcriture)
 		{
-			if (ipOuvertureFichierEnAccesLectureEcriture)
+			if (!ipOuvertureFichierEnAccesLectureEcriture)
 			{
-				// When the flag is true, File.ReadAllLines is used with its default sharing. The
-				// stream branch below allows other processes to write while the file is read,
-				// which is the reverse of what the flag name suggests.
+				// When the flag is false, File.ReadAllLines is used with its default sharing. The
+				// stream branch below allows other processes to write while the file is read.
 				return File.ReadAllLines(ipCheminFichier, ipEncoding);
 			}
 			else

@@ -13,7 +13,7 @@ namespace BeldaTia
         /// </summary>
         public static bool SynchroniserAttributs(XElement ipXSource1, XElement ipXDest1, List<string> ipListeChampAIgnorer)
         {
-            if (!ipXSource1.Attributes().Equals(ipXDest1.Attributes()))
+            if (!ipXSource1.Attributes().Select(a => a.ToString()).SequenceEqual(ipXDest1.Attributes().Select(a => a.ToString())))
             {
                 //Recherche du nom étendu
                 string lNomEtendu;
@@ -41,7 +41,7 @@ namespace BeldaTia
                     }
                     else
                     {
-                        lNomEtendu = lXAttributNomFichierSrc1.Name + "[" + lNomEtendu;
+                        lNomEtendu = ipXSource1.Name + "[" + lNomEtendu;
                     }
                 }
                 else

@@ -115,6 +115,8 @@ namespace BeldaTia.Tests
             Assert.Equal(@"C:\dossier\", @"C:\dossier ".AvecSlash());
             Assert.Equal(@"C:\dossier", Utilitaire.SansSlash(@"C:\dossier\"));
             Assert.Equal("b]c", Utilitaire.ChaineEntre("a[b]c]", "[", "]"));
+            Assert.Equal("b", Utilitaire.ChaineEntre("a<<b>>c", "<<", ">>"));
+            Assert.Null(Utilitaire.ChaineEntre("<<a", "<<", "<"));
             Assert.Equal("un DEUX un", Utilitaire.RemplacerChaine("UN DEUX Un", "un", "un"));
             Assert.Equal("a_b", Utilitaire.FiltrerChaineAlphaNumerique("a-b", '_'));
             Assert.Equal(new[] { "prog", "mon fichier.txt", "-v" }, Utilitaire.ExtraireArguments("prog \"mon fichier.txt\"  -v"));

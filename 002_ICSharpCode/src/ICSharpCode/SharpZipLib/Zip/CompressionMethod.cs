@@ -23,7 +23,7 @@ namespace ICSharpCode.SharpZipLib.Zip
         /// <summary>
         /// Compression using BZip2
         /// </summary>
-        BZip2 = 11,
+        BZip2 = 12,
 
         /// <summary>
         /// WinZip AES encryption.
