@@ -174,7 +174,7 @@ Public Class Chart
     End Sub
     ''' <summary>
     ''' Transposes the grid: a 2-column by 3-row input gives 3 columns of 2 rows. Row names come
-    ''' from the first column only, and only Nom, Valeur, ValeurEtiquette and EstExplose are carried over. Returns
+    ''' from the first column only, and only Nom, Valeur, ValeurX, ValeurEtiquette and EstExplose are carried over. Returns
     ''' Nothing for an empty list.
     ''' </summary>
     Private Function CloneListeColonnes(ByVal ipListeColonnes As List(Of Colonne)) As List(Of Colonne)
@@ -189,6 +189,7 @@ Public Class Chart
                     Dim mpLigneClone As New Ligne
                     mpLigneClone.Nom = ipListeColonnes(x).Nom
                     mpLigneClone.Valeur = ipListeColonnes(x).ListeLigne(i).Valeur
+                    mpLigneClone.ValeurX = ipListeColonnes(x).ListeLigne(i).ValeurX
                     mpLigneClone.ValeurEtiquette = ipListeColonnes(x).ListeLigne(i).ValeurEtiquette
                     mpLigneClone.EstExplose = ipListeColonnes(x).ListeLigne(i).EstExplose
                     mpColClone.ListeLigne.Add(mpLigneClone)

@@ -993,6 +993,7 @@ Public Class Impression
 						If xi = "[pgn" Then xi = String.Empty
 						cpt_pos_vide_prec = InStr(1, xi, "[pgn", CompareMethod.Binary)
 					End While
+					texteNettoye = xi
 				Else
 					texteNettoye = xi
 				End If
@@ -1049,7 +1050,7 @@ Public Class Impression
 		Dim fichierLot As String
 
 		' Each distinct error recorded since Document_Debut is listed. Any answer other than Yes
-		' abandons the send and returns False.
+		' abandons the send, closes and removes the work and pagination files, and returns False.
 		If Not mListeErreur Is Nothing AndAlso mListeErreur.Count > 0 Then
 			Dim message As String
 			If mListeErreur.Count = 1 Then
@@ -1063,6 +1064,9 @@ Public Class Impression
 			message &= vbNewLine & "Voulez-vous imprimer quand même ?"
 			Dim choix As MsgBoxResult = MsgBox(message, MsgBoxStyle.YesNoCancel, "Confirmation pour l'impression")
 			If choix <> MsgBoxResult.Yes Then
+				mFichierTravail.Fermer()
+				If System.IO.File.Exists(mCheminTravail) Then System.IO.File.Delete(mCheminTravail)
+				If System.IO.File.Exists(mFichierPagination) Then System.IO.File.Delete(mFichierPagination)
 				Document_Envoi = False
 				Exit Function
 			End If
@@ -1447,6 +1451,7 @@ compte_rendu_shell_erreur:
 					End Select
 				End If
 				If xcase.Style IsNot Nothing AndAlso xcase.Style.CouleurTexte.HasValue Then
+					If intituleEtStyle.Length > 0 Then intituleEtStyle &= " "
 					intituleEtStyle &= "ct" & Utilitaire.CouleurVersChaine(xcase.Style.CouleurTexte.Value)
 				End If
 				Tableau_Donnee(compteurLigne, compteurColonne, valeur, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique,

@@ -400,6 +400,7 @@ Partial Friend NotInheritable Class MsChartRenderer
         msInteractif.StartPosition = FormStartPosition.CenterScreen
 
         msInteractif.ShowDialog()
+        msInteractif.Dispose()
 
     End Sub
 

@@ -621,7 +621,7 @@ Partial Public Class Tools
                 Dim _CheminFichierTemp = _CheminSousRep & "DADSU_R1WIN_" & DateTime.Now.ToString("ddHHmmss") & ".xml"
                 _Xml.Save(_CheminFichierTemp)
                 Dim _TexteDuFichier = IO.File.ReadAllText(_CheminFichierTemp, BeldaTia.Utilitaire.EncodageLatin)
-                IO.File.WriteAllText(_CheminFichierTemp, _TexteDuFichier, New System.Text.UTF8Encoding(False))
+                IO.File.WriteAllText(_CheminFichierTemp, _TexteDuFichier, BeldaTia.Utilitaire.EncodageLatin)
 
                 ' Fichier clé 
                 Dim _CheminFichierCle = _CheminSousRep & "Cle.txt"

@@ -2,7 +2,8 @@
 // An HttpListener on 127.0.0.1 at the port given on the command line (ServeurWeb.exe <port>):
 // - POST with a SOAPAction header: an XML reply naming the action's method, the posted document's
 //   root element and its element count;
-// - POST to /reporting: the XML (key in the query's "cle") or a zip (Cle.txt and the XML inside);
+// - POST to /reporting: the XML (key in the query's "cle") or a zip (Cle.txt and the XML inside),
+//   the XML read in the encoding that its declaration names;
 //   with a key and a document that parses, a small PDF naming the root element and its element
 //   count; otherwise an XML message with a Libelle attribute and a CodeRetour element;
 // - anything else: 404.
@@ -66,30 +67,33 @@ namespace ServeurWeb
             else if (requete.HttpMethod == "POST" && requete.Url.AbsolutePath == "/reporting")
             {
                 string cle = requete.QueryString["cle"];
-                string xml = null;
+                byte[] xml = null;
                 if (requete.ContentType == "application/zip")
                 {
                     using (var archive = new ZipArchive(new MemoryStream(corps)))
                     {
                         foreach (ZipArchiveEntry entree in archive.Entries)
                         {
-                            using (var lecteur = new StreamReader(entree.Open(), Encoding.UTF8))
+                            using (Stream flux = entree.Open())
+                            using (var contenu = new MemoryStream())
                             {
-                                if (entree.Name == "Cle.txt") cle = lecteur.ReadToEnd();
-                                else if (entree.Name.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)) xml = lecteur.ReadToEnd();
+                                flux.CopyTo(contenu);
+                                if (entree.Name == "Cle.txt") cle = Encoding.UTF8.GetString(contenu.ToArray());
+                                else if (entree.Name.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)) xml = contenu.ToArray();
                             }
                         }
                     }
                 }
                 else
                 {
-                    xml = Encoding.UTF8.GetString(corps);
+                    xml = corps;
                 }
 
                 XDocument document = null;
                 try
                 {
-                    document = XDocument.Parse(xml ?? string.Empty);
+                    // Read in the encoding that the declaration names, UTF-8 without one.
+                    document = XDocument.Load(new MemoryStream(xml ?? new byte[0]));
                 }
                 catch (Exception)
                 {

@@ -195,7 +195,7 @@ Public Class ImpressionTests
         Assert.Equal({CShort(Impression.CST_imp_cadre.CST_IMP_cadre_aucun), CShort(Impression.CST_imp_cadre.CST_IMP_cadre_Cadre_Entier)}, _Titres.Select(Function(b) b.Border).ToArray())
         Dim _Cases = _Blocs.Where(Function(b) b.Kind = 3).ToList()
         Assert.Equal({"Salon", (25.5).ToString("0.00"), "Cuisine", (0.0).ToString("0.00")}, _Cases.Select(Function(b) Texte(b.Text)).ToArray())
-        Assert.Equal({"TITLE", "TITLE", "cf#f5f5f5ctrgb(1,2,3)", "cf#f5f5f5"}, _Cases.Select(Function(b) Texte(b.FontName)).ToArray())
+        Assert.Equal({"TITLE", "TITLE", "cf#f5f5f5 ctrgb(1,2,3)", "cf#f5f5f5"}, _Cases.Select(Function(b) Texte(b.FontName)).ToArray())
         Assert.Equal({0S, 1S, 0S, 1S}, _Cases.Select(Function(b) b.Style2).ToArray())
         Assert.Equal({CShort(Impression.CST_imp_cadre.CST_IMP_Cadre_Sans_Bas), CShort(Impression.CST_imp_cadre.CST_IMP_Cadre_Sans_Haut)}, _Cases.Where(Function(b) b.Column = 1).Select(Function(b) b.Border).ToArray())
     End Sub
@@ -204,16 +204,19 @@ Public Class ImpressionTests
     Public Sub Pagination_FichierDonneOuModeleParDefaut()
         Dim _Pagination = Path.Combine(_Appli, "pagination.tmp")
         Dim _Modele = File.ReadAllBytes(Path.Combine(_Appli, "F2GfxGateway01.tmp"))
-        Dim _Entete = Text.Encoding.ASCII.GetBytes("ENTETE")
-        Dim _Contenu = _Modele.Take(3 * 341).Concat(_Modele.Take(341)).Concat(_Modele.Skip(3 * 341)).ToArray()
-        _Contenu(3 * 341) = 1
-        Array.Copy(_Entete, 0, _Contenu, 3 * 341 + 2, _Entete.Length)
+        Dim _Contenu = _Modele.Take(3 * 341).Concat(_Modele.Take(341)).Concat(_Modele.Take(341)).Concat(_Modele.Skip(3 * 341)).ToArray()
+        ' Le second bloc, sur la même ligne, porte une balise de pagination, retirée de son texte.
+        For Each _Bloc In {Tuple.Create(3, "ENTETE"), Tuple.Create(4, "[pgn1Balise")}
+            Dim _Texte = Text.Encoding.ASCII.GetBytes(_Bloc.Item2)
+            _Contenu(_Bloc.Item1 * 341) = 1
+            Array.Copy(_Texte, 0, _Contenu, _Bloc.Item1 * 341 + 2, _Texte.Length)
+        Next
         File.WriteAllBytes(_Pagination, _Contenu)
 
         Dim _Imp = Debuter(_Pagination)
         _Imp.Ligne_Texte("Corps")
         Assert.True(_Imp.Document_Envoi(Impression.CST_Imp_type.CST_IMP_GenerationUniquement, True))
-        Assert.Equal({"ENTETE", "[saut de page]", "[saut de page]", "[saut de page]", "Corps"}, File.ReadAllLines(_Rendu))
+        Assert.Equal({"ENTETE Balise", "[saut de page]", "[saut de page]", "[saut de page]", "Corps"}, File.ReadAllLines(_Rendu))
 
         _Imp = Debuter(Path.Combine(_Appli, "absente.tmp"))
         _Imp.Ligne_Texte("Défaut")
