@@ -987,7 +987,7 @@ Public Class Impression
 				cpt_pos_vide_prec = InStr(1, xi, "[pgn", CompareMethod.Binary)
 				If cpt_pos_vide_prec > 0 Then
 					While cpt_pos_vide_prec > 0
-						IdLignePrecedenteVide = Convert.ToInt32(Val(Mid(xi, (cpt_pos_vide_prec + 2), 4)))
+						IdLignePrecedenteVide = Convert.ToInt32(Val(Mid(xi, (cpt_pos_vide_prec + 4), 4)))
 
 						xi = Right(xi, Len(xi) - cpt_pos_vide_prec - 3 - Len(Trim(Str(IdLignePrecedenteVide))))
 						If xi = "[pgn" Then xi = String.Empty

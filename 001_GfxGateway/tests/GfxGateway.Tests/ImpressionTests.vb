@@ -206,7 +206,7 @@ Public Class ImpressionTests
         Dim _Modele = File.ReadAllBytes(Path.Combine(_Appli, "F2GfxGateway01.tmp"))
         Dim _Contenu = _Modele.Take(3 * 341).Concat(_Modele.Take(341)).Concat(_Modele.Take(341)).Concat(_Modele.Skip(3 * 341)).ToArray()
         ' Le second bloc, sur la même ligne, porte une balise de pagination, retirée de son texte.
-        For Each _Bloc In {Tuple.Create(3, "ENTETE"), Tuple.Create(4, "[pgn1Balise")}
+        For Each _Bloc In {Tuple.Create(3, "ENTETE"), Tuple.Create(4, "[pgn12Balise")}
             Dim _Texte = Text.Encoding.ASCII.GetBytes(_Bloc.Item2)
             _Contenu(_Bloc.Item1 * 341) = 1
             Array.Copy(_Texte, 0, _Contenu, _Bloc.Item1 * 341 + 2, _Texte.Length)
