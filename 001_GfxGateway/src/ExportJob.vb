@@ -12,12 +12,12 @@ Partial Friend Class ExportJob
         Private ReadOnly _Valeurs As New Specialized.NameValueCollection()
 
         ''' <summary>Ajoute une valeur à la prochaine requête.</summary>
-        Public Sub aq(ByVal ipNom As String, ByVal ipValeur As String)
+        Public Sub AjouterValeur(ByVal ipNom As String, ByVal ipValeur As String)
             _Valeurs.Add(ipNom, ipValeur)
         End Sub
 
         ''' <summary>Ajoute le contenu d'un fichier à la prochaine requête.</summary>
-        Public Sub lh(ByVal ipNom As String, ByVal ipCheminFichier As String)
+        Public Sub AjouterFichier(ByVal ipNom As String, ByVal ipCheminFichier As String)
             _Valeurs.Add(ipNom, IO.File.ReadAllText(ipCheminFichier))
         End Sub
 
@@ -25,7 +25,7 @@ Partial Friend Class ExportJob
         ''' Envoie les valeurs ajoutées à l'url (relative à l'adresse de base) et retourne les octets
         ''' de la réponse ; opDerniereRequete reçoit l'url envoyée.
         ''' </summary>
-        Public Sub aq(ByVal ipUrl As String, ByRef opContenu As Byte(), ByRef opDerniereRequete As String)
+        Public Sub Envoyer(ByVal ipUrl As String, ByRef opContenu As Byte(), ByRef opDerniereRequete As String)
             Using _Client As New WebClient()
                 _Client.BaseAddress = Environment.GetEnvironmentVariable(CstVariableAdresseBase)
                 Try
@@ -52,22 +52,22 @@ Partial Friend Class ExportJob
     Partial Private NotInheritable Class ExportSection
 
         ''' <summary>Numéro du scénario.</summary>
-        Public Function ln() As Integer
-            Return _NoScen
+        Public Function NumeroScenario() As Integer
+            Return _NoScenario
         End Function
 
         ''' <summary>Libellé du scénario.</summary>
-        Public Function lo() As String
-            Return _Libellescen
+        Public Function LibelleScenario() As String
+            Return _LibelleScenario
         End Function
 
         ''' <summary>Nombre d'articles annoncés par le scénario.</summary>
-        Public Function dw() As Integer
-            Return _FinancementsCods
+        Public Function NombreArticles() As Integer
+            Return _NombreArticles
         End Function
 
         ''' <summary>Articles du scénario.</summary>
-        Public Function dv() As List(Of ExportOption)
+        Public Function Articles() As List(Of ExportOption)
             Return _ListeArticles
         End Function
 
@@ -75,7 +75,7 @@ Partial Friend Class ExportJob
         ''' Un scénario lu d'un bloc "no|libellé|critère|nombre d'articles[|xquery dates[|Oui]]",
         ''' Nothing quand le bloc ne s'y prête pas.
         ''' </summary>
-        Public Shared Function dv(ByVal ipBloc As String) As ExportSection
+        Public Shared Function Lire(ByVal ipBloc As String) As ExportSection
             Dim _Champs = LireChamps(ipBloc)
             Dim _No, _NombreArticles As Integer
             If _Champs.Length < 4 OrElse Not Integer.TryParse(_Champs(0), _No) OrElse Not Integer.TryParse(_Champs(3), _NombreArticles) Then
@@ -89,15 +89,15 @@ Partial Friend Class ExportJob
         Partial Public NotInheritable Class ExportOption
 
             ''' <summary>Numéro d'ordre de l'article.</summary>
-            Public Function ev() As Integer
-                Return _Noord
+            Public Function NumeroOrdre() As Integer
+                Return _NoOrdre
             End Function
 
             ''' <summary>
             ''' Un article lu d'un bloc "no d'ordre|libellé[|Oui]", Nothing quand le bloc ne s'y prête
             ''' pas ou que son libellé ne contient pas le filtre.
             ''' </summary>
-            Public Shared Function ev(ByVal ipBloc As String, ByVal ipFiltre As String) As ExportOption
+            Public Shared Function Lire(ByVal ipBloc As String, ByVal ipFiltre As String) As ExportOption
                 Dim _Champs = LireChamps(ipBloc)
                 Dim _No As Integer
                 If _Champs.Length < 2 OrElse Not Integer.TryParse(_Champs(0), NumberStyles.Integer, CultureInfo.InvariantCulture, _No) Then

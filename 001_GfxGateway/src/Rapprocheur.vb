@@ -26,10 +26,10 @@ Partial Friend Class ExportJob
     ''' </summary>
     Public Function Export() As AttestationResult
         Dim generateur As New RequestBuilder()
-        Dim contenoXMLFinalBase64 As Byte() = Nothing
-        Dim dernierebalise As String = Nothing
+        Dim contenuReponse As Byte() = Nothing
+        Dim derniereRequete As String = Nothing
 
-        ' Trimmed only when present, because this value is compared with lo() below.
+        ' Trimmed only when present, because this value is compared with LibelleScenario() below.
         Dim no_logement = XExtension.XPathEvaluerString(_XElemSource, "/BaseDocument/DES_Administrativ/DES_AdministrativList/DES_Administrativ/Ldd_solo")
 
         If Not String.IsNullOrEmpty(no_logement) Then
@@ -58,70 +58,70 @@ Partial Friend Class ExportJob
             FiltreScenario = "#USER#"
             filtreUtilisateur = True
         End If
-        Dim proposition = "ConsommationEauEDL_Computer.asp"
+        Dim pageRequetes = "ConsommationEauEDL_Computer.asp"
         With generateur
-            .aq(LocalizedStrings.dj(1753408722), XExtension.XPathEvaluerString(_XElemRSE, "RSEGate/QueryStringAuthorization"))
-            .aq(LocalizedStrings.dj(1753408713), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408766)))
+            .AjouterValeur(LocalizedStrings.dj(1753408722), XExtension.XPathEvaluerString(_XElemRSE, "RSEGate/QueryStringAuthorization"))
+            .AjouterValeur(LocalizedStrings.dj(1753408713), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408766)))
             'On va tenir compte de la date pour faire jouer le cas échéant les règles de gestion liées aux changements temporels de périmètre
-            .aq(String.Format(LocalizedStrings.dj(1753408747), proposition, FiltreScenario), contenoXMLFinalBase64, dernierebalise)
+            .Envoyer(String.Format(LocalizedStrings.dj(1753408747), pageRequetes, FiltreScenario), contenuReponse, derniereRequete)
             'On récupère les principaux éléments de réponse
         End With
 
         ' A response containing "ASTGate" stops the export before any scenario is read.
-        If System.Text.Encoding.UTF8.GetString(contenoXMLFinalBase64).Contains("ASTGate") Then
+        If System.Text.Encoding.UTF8.GetString(contenuReponse).Contains("ASTGate") Then
             Return AttestationResult.ModèleDocumentIntrouvable
         End If
         Dim strContenuXML As String
-        generateur.aq(String.Format(LocalizedStrings.dj(1753408747), proposition, FiltreScenario), contenoXMLFinalBase64, dernierebalise)
-        strContenuXML = System.Text.Encoding.UTF8.GetString(contenoXMLFinalBase64)
+        generateur.Envoyer(String.Format(LocalizedStrings.dj(1753408747), pageRequetes, FiltreScenario), contenuReponse, derniereRequete)
+        strContenuXML = System.Text.Encoding.UTF8.GetString(contenuReponse)
 
         '<>>On va chercher le critère de rapprochement dans le document source
         Dim lstScénarii As List(Of ExportSection) = AnalyserScenarii(strContenuXML, FiltreScenario)
         Dim scénario = CType(If(lstScénarii.Count > 0, lstScénarii.First(), Nothing), ExportSection)
 
-        ' The list request is repeated after the "#GLOBAL#" step and the lh call, and its first
-        ' scenario becomes the global one.
-        generateur.aq(LocalizedStrings.dj(1753408586), "#GLOBAL#")
+        ' The list request is repeated after the "#GLOBAL#" step and the AjouterFichier call, and
+        ' its first scenario becomes the global one.
+        generateur.AjouterValeur(LocalizedStrings.dj(1753408586), "#GLOBAL#")
 
-        ' True only for the exact text "Oui". It selects the lh argument and which version fields
-        ' each article sends.
+        ' True only for the exact text "Oui". It selects the AjouterFichier argument and which
+        ' version fields each article sends.
         Dim ajouterNumerosVersion = XExtension.XPathEvaluerString(_XElemRSE, "RSEGate/AjouterNumerosVersionRubriques") = "Oui"
         If ajouterNumerosVersion Then
-            generateur.lh(LocalizedStrings.dj(1753408543), _CheminFichierXML)
+            generateur.AjouterFichier(LocalizedStrings.dj(1753408543), _CheminFichierXML)
         Else
-            generateur.lh(LocalizedStrings.dj(1753408563), _CheminFichierXML)
+            generateur.AjouterFichier(LocalizedStrings.dj(1753408563), _CheminFichierXML)
         End If
 
-        generateur.aq(String.Format(LocalizedStrings.dj(1753408747), proposition, FiltreScenario), contenoXMLFinalBase64, dernierebalise)
+        generateur.Envoyer(String.Format(LocalizedStrings.dj(1753408747), pageRequetes, FiltreScenario), contenuReponse, derniereRequete)
 
-        strContenuXML = System.Text.Encoding.UTF8.GetString(contenoXMLFinalBase64)
+        strContenuXML = System.Text.Encoding.UTF8.GetString(contenuReponse)
         lstScénarii = AnalyserScenarii(strContenuXML, FiltreScenario)
         Dim scénarioGlobal = CType(If(lstScénarii.Count > 0, lstScénarii.First(), Nothing), ExportSection)
 
         Dim résultat As AttestationResult
         ' Goes ahead only when a global scenario exists and one of two cases holds. Either no
-        ' plain scenario was found, or both exist, their ln() values differ, and the global one's
-        ' lo() equals the trimmed housing number. Equal ln() values end with AucunScénarioTrouvé
-        ' and nothing is written.
+        ' plain scenario was found, or both exist, their NumeroScenario() values differ, and the
+        ' global one's LibelleScenario() equals the trimmed housing number. Equal NumeroScenario()
+        ' values end with AucunScénarioTrouvé and nothing is written.
         If (scénarioGlobal IsNot Nothing AndAlso scénario Is Nothing) OrElse
-           (scénarioGlobal IsNot Nothing AndAlso scénario IsNot Nothing AndAlso scénarioGlobal.ln() <> scénario.ln() AndAlso scénarioGlobal.lo() = no_logement) Then
+           (scénarioGlobal IsNot Nothing AndAlso scénario IsNot Nothing AndAlso scénarioGlobal.NumeroScenario() <> scénario.NumeroScenario() AndAlso scénarioGlobal.LibelleScenario() = no_logement) Then
 
-            Dim requêteScénario = String.Format(LocalizedStrings.dj(1753408569), proposition, FiltreScenario, scénarioGlobal.ln().ToString())
-            generateur.aq(requêteScénario, contenoXMLFinalBase64, dernierebalise)
-            generateur.aq(LocalizedStrings.dj(1753409002), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408899)))
-            generateur.aq(LocalizedStrings.dj(1753408955), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408862)))
-            generateur.aq(LocalizedStrings.dj(1753408864), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408794)))
-            generateur.aq(requêteScénario, contenoXMLFinalBase64, dernierebalise)
+            Dim requêteScénario = String.Format(LocalizedStrings.dj(1753408569), pageRequetes, FiltreScenario, scénarioGlobal.NumeroScenario().ToString())
+            generateur.Envoyer(requêteScénario, contenuReponse, derniereRequete)
+            generateur.AjouterValeur(LocalizedStrings.dj(1753409002), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408899)))
+            generateur.AjouterValeur(LocalizedStrings.dj(1753408955), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408862)))
+            generateur.AjouterValeur(LocalizedStrings.dj(1753408864), XExtension.XPathEvaluerString(_XElemRSE, LocalizedStrings.dj(1753408794)))
+            generateur.Envoyer(requêteScénario, contenuReponse, derniereRequete)
             ' Stays RAS unless an article type is unknown. That stops the article loop, yet the
             ' closing request and the file write still run.
             résultat = AttestationResult.RAS
-            ' Article numbers start at 1 and follow the order of dv(). The number is raised only
+            ' Article numbers start at 1 and follow the order of Articles(). The number is raised only
             ' at the end of a complete pass.
             Dim noArticle = 1
-            For Each article In scénarioGlobal.dv()
-                generateur.aq(String.Format(LocalizedStrings.dj(1753408747), proposition, FiltreScenario), contenoXMLFinalBase64, dernierebalise)
-                Dim requêteArticle = String.Format(LocalizedStrings.dj(1753408819), proposition, FiltreScenario, article.ev().ToString())
-                generateur.aq(requêteArticle, contenoXMLFinalBase64, dernierebalise)
+            For Each article In scénarioGlobal.Articles()
+                generateur.Envoyer(String.Format(LocalizedStrings.dj(1753408747), pageRequetes, FiltreScenario), contenuReponse, derniereRequete)
+                Dim requêteArticle = String.Format(LocalizedStrings.dj(1753408819), pageRequetes, FiltreScenario, article.NumeroOrdre().ToString())
+                generateur.Envoyer(requêteArticle, contenuReponse, derniereRequete)
                 Dim cheminArticle = LocalizedStrings.dj(1753409277) & noArticle & LocalizedStrings.dj(1753415409)
                 Dim typeArticle = XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409181))
                 Dim typeChamp As FieldKind
@@ -138,102 +138,102 @@ Partial Friend Class ExportJob
                         résultat = AttestationResult.TypeActionInconnu
                         Exit For
                 End Select
-                generateur.aq(LocalizedStrings.dj(1753409076), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409068)))
-                generateur.aq(LocalizedStrings.dj(1753409483), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409504)))
-                generateur.aq(LocalizedStrings.dj(1753409436), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409469)))
+                generateur.AjouterValeur(LocalizedStrings.dj(1753409076), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409068)))
+                generateur.AjouterValeur(LocalizedStrings.dj(1753409483), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409504)))
+                generateur.AjouterValeur(LocalizedStrings.dj(1753409436), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409469)))
                 If Not ajouterNumerosVersion Then
                     Select Case typeChamp
                         Case FieldKind.PlusieursNodes, FieldKind.Tous
-                            generateur.aq(LocalizedStrings.dj(1753409373), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409398)))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753409373), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409398)))
                     End Select
                 Else
-                    generateur.aq(LocalizedStrings.dj(1753409390), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409295)))
+                    generateur.AjouterValeur(LocalizedStrings.dj(1753409390), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409295)))
                 End If
                 If filtreUtilisateur Then
                     Select Case typeChamp
                         Case FieldKind.AuPlusUnNode, FieldKind.Tous
-                            generateur.aq(LocalizedStrings.dj(1753409327), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407686)))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753409327), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407686)))
                             ' The binary If substitutes "Undefined" only when the lookup returns
                             ' Nothing, so an empty string is sent as is.
-                            generateur.aq(LocalizedStrings.dj(1753407740), If(XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407647)), "Undefined"))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407740), If(XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407647)), "Undefined"))
                     End Select
                 End If
                 If ajouterNumerosVersion Then
                     Select Case typeChamp
                         Case FieldKind.AuPlusUnNode, FieldKind.Tous
-                            generateur.aq(LocalizedStrings.dj(1753407673), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407579)))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407673), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407579)))
                     End Select
                 End If
                 ' These three optional values are sent only when non-empty.
                 Dim valeur = XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407604))
                 If Not String.IsNullOrEmpty(valeur) Then
-                    generateur.aq(LocalizedStrings.dj(1753407508), valeur)
+                    generateur.AjouterValeur(LocalizedStrings.dj(1753407508), valeur)
                 End If
                 valeur = XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407541))
                 If Not String.IsNullOrEmpty(valeur) Then
-                    generateur.aq(LocalizedStrings.dj(1753407957), valeur)
+                    generateur.AjouterValeur(LocalizedStrings.dj(1753407957), valeur)
                 End If
                 valeur = XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407990))
                 If Not String.IsNullOrEmpty(valeur) Then
-                    generateur.aq(LocalizedStrings.dj(1753407888), valeur)
+                    generateur.AjouterValeur(LocalizedStrings.dj(1753407888), valeur)
                 End If
                 ' Each flag equal to exactly "Oui" repeats the call with the same first argument,
                 ' so an article can carry several such values.
                 Select Case typeChamp
                     Case FieldKind.PlusieursNodes, FieldKind.Tous
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407923)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753407845))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753407845))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753407754)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408209))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408209))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408198)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408149))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408149))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408178)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408076))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408076))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408020)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753409108))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753409108))
                         End If
-                        generateur.aq(LocalizedStrings.dj(1753408058), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408467)))
+                        generateur.AjouterValeur(LocalizedStrings.dj(1753408058), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408467)))
                     Case FieldKind.AuPlusUnNode
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408459)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408495))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408495))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408409)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408445))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408445))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408431)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408371))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408371))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408381)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408257))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753408257))
                         End If
                         If XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753408307)) = "Oui" Then
-                            generateur.aq(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753406679))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753407818), LocalizedStrings.dj(1753406679))
                         End If
-                        generateur.aq(LocalizedStrings.dj(1753406657), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753406697)))
+                        generateur.AjouterValeur(LocalizedStrings.dj(1753406657), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753406697)))
                 End Select
                 If ajouterNumerosVersion Then
                     Select Case typeChamp
                         Case FieldKind.AuPlusUnNode
-                            generateur.aq(LocalizedStrings.dj(1753406640), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753406550)))
+                            generateur.AjouterValeur(LocalizedStrings.dj(1753406640), XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753406550)))
                     End Select
                 End If
-                generateur.aq(LocalizedStrings.dj(1753406587), article.ev().ToString())
+                generateur.AjouterValeur(LocalizedStrings.dj(1753406587), article.NumeroOrdre().ToString())
                 ' "Cas" receives the same type value that chose typeChamp.
-                generateur.aq("Cas", XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409181)))
-                generateur.aq(LocalizedStrings.dj(1753406562), String.Empty)
+                generateur.AjouterValeur("Cas", XExtension.XPathEvaluerString(_XElemRSE, cheminArticle & LocalizedStrings.dj(1753409181)))
+                generateur.AjouterValeur(LocalizedStrings.dj(1753406562), String.Empty)
                 ' The article request is sent again after its fields.
-                generateur.aq(requêteArticle, contenoXMLFinalBase64, dernierebalise)
+                generateur.Envoyer(requêteArticle, contenuReponse, derniereRequete)
                 noArticle += 1
             Next
-            Dim requêteFin = String.Format(LocalizedStrings.dj(1753406573), proposition, scénarioGlobal.ln().ToString())
-            generateur.aq(requêteFin, contenoXMLFinalBase64, dernierebalise)
+            Dim requêteFin = String.Format(LocalizedStrings.dj(1753406573), pageRequetes, scénarioGlobal.NumeroScenario().ToString())
+            generateur.Envoyer(requêteFin, contenuReponse, derniereRequete)
             ' Overwrites any file at that path with the final buffer, and is reached only on the
             ' accepted branch.
-            File.WriteAllBytes(_CheminADocxInitial, contenoXMLFinalBase64)
+            File.WriteAllBytes(_CheminADocxInitial, contenuReponse)
         Else
             résultat = AttestationResult.AucunScénarioTrouvé
         End If
@@ -257,18 +257,18 @@ Partial Friend Class ExportJob
             While (exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.DebutChaineRecherche_HandleWithCare))
                 ' The captured text runs up to and includes "Nouvel article ".
                 Dim scénarioTrouvé = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.Oui)
-                Dim scénario = ExportSection.dv(scénarioTrouvé)
-                ' A chunk for which dv returns Nothing adds no scenario.
+                Dim scénario = ExportSection.Lire(scénarioTrouvé)
+                ' A chunk for which Lire returns Nothing adds no scenario.
                 If scénario IsNot Nothing Then
                     Loggeur.Indentation += 1
-                    ' Runs dw() passes. A pass that finds no marker, or gets Nothing from ev, adds
-                    ' nothing, so the list can end shorter than dw().
-                    For i = 0 To scénario.dw() - 1
+                    ' Runs NombreArticles() passes. A pass that finds no marker, or gets Nothing from
+                    ' Lire, adds nothing, so the list can end shorter than NombreArticles().
+                    For i = 0 To scénario.NombreArticles() - 1
                         If exp.TrouverSuivant("Nouveau scénario", ExplorateurTexte.EnumNouveauPositionnement.DebutChaineRecherche_HandleWithCare) Then
                             Dim articledetecté = exp.RecupererJusquA("Nouvel article ", ExplorateurTexte.EnumInclureChaineRecherche.Oui)
-                            Dim article = ExportSection.ExportOption.ev(articledetecté, chaineRésultats)
+                            Dim article = ExportSection.ExportOption.Lire(articledetecté, chaineRésultats)
                             If article IsNot Nothing Then
-                                scénario.dv().Add(article)
+                                scénario.Articles().Add(article)
                             End If
 
                         End If
@@ -284,10 +284,10 @@ Partial Friend Class ExportJob
 
     Partial Private NotInheritable Class ExportSection
         Private ReadOnly _ListeArticles As New List(Of ExportOption)()
-        Private ReadOnly _NoScen As Integer
-        Private ReadOnly _Libellescen As String
+        Private ReadOnly _NoScenario As Integer
+        Private ReadOnly _LibelleScenario As String
         Private ReadOnly _ExpressionRégulièreTitre As String
-        Private ReadOnly _FinancementsCods As Integer
+        Private ReadOnly _NombreArticles As Integer
         Private ReadOnly _FournisseurDatesScenarioXQuery As String
         Private ReadOnly _AppliquerCritèreSupplémentaire As Boolean
 
@@ -296,30 +296,30 @@ Partial Friend Class ExportJob
         ''' </summary>
         Private Sub New(ByVal idScenario As Integer, ByVal libelleScénario As String,
                ByVal expressionRégulièreTitre As String,
-               ByVal financementscéncn As Integer, ByVal fournisseurDatesScenarioXQuery As String,
+               ByVal nombreArticles As Integer, ByVal fournisseurDatesScenarioXQuery As String,
                ByVal bAppliquerCritèreSupplémentaire As Boolean)
-            Me._NoScen = idScenario
-            Me._Libellescen = libelleScénario
+            Me._NoScenario = idScenario
+            Me._LibelleScenario = libelleScénario
             Me._ExpressionRégulièreTitre = expressionRégulièreTitre.Trim()
-            Me._FinancementsCods = financementscéncn
+            Me._NombreArticles = nombreArticles
             Me._FournisseurDatesScenarioXQuery = fournisseurDatesScenarioXQuery
             Me._AppliquerCritèreSupplémentaire = bAppliquerCritèreSupplémentaire
             Loggeur.Notifier("Analyse du scénario no {0} pour critère {1}", idScenario, Me._ExpressionRégulièreTitre, Me._AppliquerCritèreSupplémentaire)
         End Sub
 
         Partial Public NotInheritable Class ExportOption
-            Private ReadOnly _Noord As Integer
-            Private ReadOnly _Libelleart As String
+            Private ReadOnly _NoOrdre As Integer
+            Private ReadOnly _LibelleArticle As String
             Private ReadOnly _Actif As Boolean
 
             ''' <summary>
             ''' libelleArticle must not be Nothing, since it is trimmed.
             ''' </summary>
             Public Sub New(ByVal noOrdreArticle As Integer, ByVal libelleArticle As String, ByVal actif As Boolean)
-                Me._Noord = noOrdreArticle
-                Me._Libelleart = libelleArticle.Trim()
+                Me._NoOrdre = noOrdreArticle
+                Me._LibelleArticle = libelleArticle.Trim()
                 Me._Actif = actif
-                Loggeur.Notifier(LocalizedStrings.dj(1753410131), Me._Noord, Me._Libelleart, Me._Actif)
+                Loggeur.Notifier(LocalizedStrings.dj(1753410131), Me._NoOrdre, Me._LibelleArticle, Me._Actif)
             End Sub
         End Class
     End Class
