@@ -265,8 +265,6 @@ Public Class FichierXml
     End Sub
 
     Public Function DefinirValeurViaXPath(ByVal ipChemin As String, ByVal ipValeur As String) As Boolean
-        Dim RetValeurModif = False
-
         Dim obj = Doc.Root.XPathEvaluate(ipChemin)
         If obj IsNot Nothing Then
             If TypeOf obj Is System.Collections.IEnumerable Then

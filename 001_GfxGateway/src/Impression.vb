@@ -137,7 +137,7 @@ Public Class Impression
 		<MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)>
 		Public FontName() As Char
 		Public Alignment As Short
-		Public Style2 As Short
+		Public Style As Short
 		Public Border As Short
 		Public FontSize As Single
 		Public Column As Short
@@ -236,8 +236,7 @@ Public Class Impression
 
 	Public ReadOnly Property LargeurPageA4 As Integer
 		Get
-			Dim Xmax As Integer = 10400
-			Return Xmax
+			Return 10400
 		End Get
 	End Property
 
@@ -255,8 +254,7 @@ Public Class Impression
 			' Only column 1 starts a new line. The other columns put their label on the same line
 			' as the previous value.
 			lbColonne1 = (ipNumColonne = enumNumColonne.colonne1)
-			Dim lbtst As Boolean = (1 = 0 Or Not UtiliseSpoolerDocx)
-			If lbtst Then ipExtra = String.Empty
+			If Not UtiliseSpoolerDocx Then ipExtra = String.Empty
 			Ligne_Texte(ipIntitule, CST_Imp_pagination.cst_imp_pagination_texte, .LabelMargin, Not lbColonne1,
 						CST_imp_Style.cst_imp_style_neutre, CST_Imp_alignement.cst_imp_align_neutre, CST_imp_cadre.CST_IMP_cadre_Neutre, String.Empty, 0)
 			Ligne_Texte(":", CST_Imp_pagination.cst_imp_pagination_texte, .SeparatorMargin, True,
@@ -274,8 +272,7 @@ Public Class Impression
 
 	Public Property UtiliseSpoolerDocx As Boolean
 		Get
-			Dim lvTemp As Boolean = True
-			Return mUtiliseSpoolerDocx Or lvTemp
+			Return mUtiliseSpoolerDocx Or True
 		End Get
 		Set(ipvalue As Boolean)
 			mUtiliseSpoolerDocx = ipvalue
@@ -283,20 +280,18 @@ Public Class Impression
 	End Property
 
 	Private Function ListeBalises() As String
-		Dim lcm As String
-		Dim includeContent As String = "InsertionValeur"
+		Dim liste As String = "InsertionValeur"
 		If mBalisesChapitre IsNot Nothing Then
 			For compteur As Integer = 0 To mBalisesChapitre.Count - 1
-				lcm = mBalisesChapitre(compteur)
 				If compteur = 0 Then
-					includeContent &= lcm
+					liste &= mBalisesChapitre(compteur)
 				Else
-					includeContent &= " / " & lcm
+					liste &= " / " & mBalisesChapitre(compteur)
 				End If
 			Next
 		End If
-		includeContent &= " }"
-		Return includeContent
+		liste &= " }"
+		Return liste
 	End Function
 
 	Public Sub VerifierFinChapitrage()
@@ -343,25 +338,25 @@ Public Class Impression
 		Tableau_Fin()
 		mBloc.Border = Convert.ToInt16(quel_cadre)
 		mBloc.Alignment = Convert.ToInt16(quel_alignement)
-		' For images, FontSize holds the width, Style2 999 marks the file for deletion, and Column
+		' For images, FontSize holds the width, Style 999 marks the file for deletion, and Column
 		' holds the insertion mode.
 		mBloc.FontSize = quelle_Largeur
-		Dim paramPrintLabs As String
+		Dim parametreLargeur As String
 		If quelle_Largeur <> 0 Then
 			If (quelle_mode And EnumModeInsertionImage.GarderDimensionPhysiqueImage) <> 0 Then
-				paramPrintLabs = LocalizedStrings.dj(1753415620) & quelle_Largeur
+				parametreLargeur = LocalizedStrings.dj(1753415620) & quelle_Largeur
 			Else
-				paramPrintLabs = LocalizedStrings.dj(1753415668) & quelle_Largeur
+				parametreLargeur = LocalizedStrings.dj(1753415668) & quelle_Largeur
 			End If
 		Else
-			paramPrintLabs = String.Empty
+			parametreLargeur = String.Empty
 		End If
-		mBloc.FontName = Utilitaire.VersTableauChar(paramPrintLabs, 50)
+		mBloc.FontName = Utilitaire.VersTableauChar(parametreLargeur, 50)
 
 		If (Option_efface_fichier_travail) Then
-			mBloc.Style2 = 999
+			mBloc.Style = 999
 		Else
-			mBloc.Style2 = 0
+			mBloc.Style = 0
 		End If
 
 		mBloc.Column = Convert.ToInt16(quelle_mode)
@@ -377,7 +372,7 @@ Public Class Impression
 
 	Public Function Document_Debut(Optional ipListeErreur As Specialized.StringCollection = Nothing,
 									Optional ByVal Pagination_fichier As String = "") As Boolean
-		Dim wx As Integer
+		Dim compteur As Integer
 
 		mUtiliseSpoolerDocx = True
 		If Not ipListeErreur Is Nothing Then
@@ -392,15 +387,15 @@ Public Class Impression
 		mNiveauChapitre = 0
 		mDernierTitre = String.Empty
 		mBalisesChapitre = Nothing
-		wx = 1
+		compteur = 1
 		Do
-			mFichierPagination = PrefixeFichierTravail() & LocalizedStrings.dj(1753414918) & Trim(Str(wx)) & ".tmp"
-			wx = wx + 1
-		Loop Until Not System.IO.File.Exists(mFichierPagination) Or (wx > 999)
+			mFichierPagination = PrefixeFichierTravail() & LocalizedStrings.dj(1753414918) & Trim(Str(compteur)) & ".tmp"
+			compteur = compteur + 1
+		Loop Until Not System.IO.File.Exists(mFichierPagination) Or (compteur > 999)
 
 		' Returns False when the first 999 names are all taken. In that case no pagination file is
 		' copied and nothing is marked as in progress.
-		If (wx > 999) Then
+		If (compteur > 999) Then
 			Document_Debut = False	 ' sortie
 		Else
 			' Without an existing pagination file, the default template from the application
@@ -425,8 +420,7 @@ Public Class Impression
 
 
 	Public Sub InsererValeurCentre(ByVal ipIntitule As String, ByVal ipValeur As String, ByVal ipExtra As String)
-		Dim lbtst As Boolean = (1 = 0 Or Not UtiliseSpoolerDocx)
-		If lbtst Then ipExtra = String.Empty
+		If Not UtiliseSpoolerDocx Then ipExtra = String.Empty
 		If Not mValeurCentreOuvert Then
 			' The widths of 6500 and 3900 add up to 10400, the same as LargeurPageA4.
 			Tableau_Creation(CST_Imp_pagination.CST_IMP_Pagination_neutre, 2, -1, 5000, CST_Imp_alignement.cst_imp_align_neutre, False, CST_imp_cadre.CST_IMP_cadre_Neutre,
@@ -447,7 +441,6 @@ Public Class Impression
 
 	Public Sub OuvrirChapitre(ByVal ipTitre As String, Optional ByVal ipBaliseXml As String = "", Optional ByVal ipAfficherNumerotation As Boolean = True)
 		Dim lfontSize As Single
-		Dim lhChapter As Boolean = True
 		Dim lAlignement As CST_Imp_alignement
 		Dim xmlTag As String
 		Dim numero As String = String.Empty
@@ -462,7 +455,7 @@ Public Class Impression
 		mNumerosChapitre(mNiveauChapitre) += 1
 		mNiveauChapitre = mNiveauChapitre + 1
 
-		If (ipAfficherNumerotation) And (1 Or mNiveauChapitre <= 5) And Not mUtiliserStylePourChapitre Then
+		If ipAfficherNumerotation And Not mUtiliserStylePourChapitre Then
 			' The prefix starts at index 1, so the level-1 counter is never shown. Example: second
 			' level-2 chapter under any level-1 chapter gives "2 /  - ".
 			For compteur As Integer = 1 To mNiveauChapitre - 1
@@ -470,7 +463,7 @@ Public Class Impression
 			Next
 			numero &= " - "
 		End If
-		If lhChapter And UtiliseSpoolerDocx Then
+		If UtiliseSpoolerDocx Then
 			' A leading "pgn" is removed and then added back, so both "pgnX" and "X" produce the
 			' tag "pgnX".
 			If Len(ipBaliseXml) > 3 AndAlso Mid(ipBaliseXml, 1, 3) = "pgn" Then
@@ -527,14 +520,13 @@ Public Class Impression
 	End Sub
 
 	Public Sub FermerChapitre(ByVal ipNomChapitre As String)
-		Dim lhChapter As Boolean = True
 		FermerTableauValeurCentre()
 		' Closing at level 0 records an error instead of letting the level go negative.
 		If mNiveauChapitre > 0 Then
 			mNiveauChapitre = mNiveauChapitre - 1
 			' The closing tag line is only requested when the level being closed was opened with a
 			' tag.
-			If lhChapter And UtiliseSpoolerDocx AndAlso mBalisesChapitre(mBalisesChapitre.Count - 1) <> String.Empty Then
+			If UtiliseSpoolerDocx AndAlso mBalisesChapitre(mBalisesChapitre.Count - 1) <> String.Empty Then
 				' ici : object ouvert : fin de contexte de l'object (pas de champs a la fin d'un titre : donc on perd le dernier contexte renseigné (le titre)
 				' pour eviter ca, on met une chaine vide par defaut
 				Ligne_Texte(String.Empty, CST_Imp_pagination.cst_imp_pagination_texte, -1, False,
@@ -602,7 +594,7 @@ Public Class Impression
 	End Property
 
 	Public Sub Saut_page(Optional ByRef Note_Bas_Haut As Boolean = False, Optional ByRef Orientation_page As CST_IMP_Orientation = CST_IMP_Orientation.CST_IMP_Orientation_Neutre)
-		Dim x As BlockRecord = New BlockRecord
+		Dim dernierBloc As BlockRecord = New BlockRecord
 		FermerTableauValeurCentre()
 		Tableau_Fin()
 		mBloc.Column = 0
@@ -615,9 +607,9 @@ Public Class Impression
 				mBloc.Alignment = 0
 		End Select
 		If Note_Bas_Haut Then
-			mBloc.Style2 = 1
+			mBloc.Style = 1
 		Else
-			mBloc.Style2 = 0
+			mBloc.Style = 0
 		End If
 		mBloc.Kind = 5
 		' mNombreBloc starts at 1, so this runs once at least one block has been written. If the
@@ -625,8 +617,8 @@ Public Class Impression
 		' new break overwrites it. Consecutive page breaks therefore collapse into one.
 		If mNombreBloc - 1 > 0 Then
 			mFichierTravail.PositionBloc = mFichierTravail.NombreBloc - 1    'lit le dernier
-			mFichierTravail.LireBloc(x)
-			If x.Kind = 5 And x.Column = 0 Then
+			mFichierTravail.LireBloc(dernierBloc)
+			If dernierBloc.Kind = 5 And dernierBloc.Column = 0 Then
 				mFichierTravail.PositionBloc = mFichierTravail.NombreBloc - 1
 			End If
 		End If
@@ -677,7 +669,7 @@ Public Class Impression
 		End If
 
 		If style_tmp <> CST_imp_Style.cst_imp_style_neutre Then
-			mBloc.Style2 = Convert.ToInt16(style_tmp)
+			mBloc.Style = Convert.ToInt16(style_tmp)
 		End If
 
 		If taille_tmp > 0 Then mBloc.FontSize = taille_tmp
@@ -712,7 +704,7 @@ Public Class Impression
 		End If
 
 		If style_tmp <> CST_imp_Style.cst_imp_style_neutre Then
-			mBloc.Style2 = Convert.ToInt16(style_tmp)
+			mBloc.Style = Convert.ToInt16(style_tmp)
 		End If
 
 		If taille_tmp > 0 Then mBloc.FontSize = taille_tmp
@@ -777,9 +769,9 @@ Public Class Impression
 		End If
 
 		If titre_cache Then
-			mBloc.Style2 = 999
+			mBloc.Style = 999
 		Else
-			mBloc.Style2 = 0
+			mBloc.Style = 0
 		End If
 		If cadre_tmp <> CST_imp_cadre.CST_IMP_cadre_Neutre Then mBloc.Border = Convert.ToInt16(cadre_tmp)
 		mNombreColonne = Nombre_colonne
@@ -903,7 +895,7 @@ Public Class Impression
 			End If
 
 			If style_tmp <> CST_imp_Style.cst_imp_style_neutre Then
-				mBloc.Style2 = Convert.ToInt16(style_tmp)
+				mBloc.Style = Convert.ToInt16(style_tmp)
 			End If
 
 			If taille_tmp > 0 Then mBloc.FontSize = Convert.ToInt16(taille_tmp)
@@ -955,68 +947,68 @@ Public Class Impression
 		Return lignetmp
 	End Function
 
-	Private Function NettoyerFichier(ByRef ipX As FichierStructure(Of BlockRecord)) As Integer	   'sort:La derniere ligne valide du fichier temporaire
+	Private Function NettoyerFichier(ByRef ipFichier As FichierStructure(Of BlockRecord)) As Integer	   'sort:La derniere ligne valide du fichier temporaire
 		Dim blocIgnore As BlockRecord = New BlockRecord
 		Dim texteNettoye As String
-		Dim linebuffer As BlockRecord = New BlockRecord
-		Dim nbLignesVides As Integer
+		Dim blocVide As BlockRecord = New BlockRecord
+		Dim nbSautsPage As Integer
 		Dim indice As Integer = 3
 		Dim nbBlocs As Integer
 		Dim derniereLigne As Integer
-		Dim xi As String
-		Dim IdLignePrecedenteVide, cpt_pos_vide_prec As Integer
+		Dim texte As String
+		Dim numeroBalise, positionBalise As Integer
 
 		' The first three blocks of the pagination file are skipped and never rewritten.
-		ipX.LireBloc(blocIgnore)    '/1ligne
-		ipX.LireBloc(blocIgnore)    '/2ligne
-		ipX.LireBloc(blocIgnore)    '/3ligne
+		ipFichier.LireBloc(blocIgnore)    '/1ligne
+		ipFichier.LireBloc(blocIgnore)    '/2ligne
+		ipFichier.LireBloc(blocIgnore)    '/3ligne
 
-		nbLignesVides = 0
-		nbBlocs = ipX.NombreBloc
+		nbSautsPage = 0
+		nbBlocs = ipFichier.NombreBloc
 		' Scanning stops after three page breaks (Kind 5, Column 0) or at the end of the file.
 		' Line skips (Column 1) are not counted.
-		Do Until nbLignesVides >= 3 Or indice > nbBlocs
-			ipX.LireBloc(mBloc)
+		Do Until nbSautsPage >= 3 Or indice > nbBlocs
+			ipFichier.LireBloc(mBloc)
 			If mBloc.Kind = 5 Then
 				If mBloc.Column = 0 Then 'Si lignevide
-					nbLignesVides += 1
+					nbSautsPage += 1
 				End If
 			Else
-				xi = RTrim(New String(mBloc.Text))		' vire les blancs de fin de ligne
+				texte = RTrim(New String(mBloc.Text))		' vire les blancs de fin de ligne
 				texteNettoye = String.Empty
-				cpt_pos_vide_prec = InStr(1, xi, "[pgn", CompareMethod.Binary)
-				If cpt_pos_vide_prec > 0 Then
-					While cpt_pos_vide_prec > 0
-						IdLignePrecedenteVide = Convert.ToInt32(Val(Mid(xi, (cpt_pos_vide_prec + 4), 4)))
+				positionBalise = InStr(1, texte, "[pgn", CompareMethod.Binary)
+				If positionBalise > 0 Then
+					While positionBalise > 0
+						numeroBalise = Convert.ToInt32(Val(Mid(texte, (positionBalise + 4), 4)))
 
-						xi = Right(xi, Len(xi) - cpt_pos_vide_prec - 3 - Len(Trim(Str(IdLignePrecedenteVide))))
-						If xi = "[pgn" Then xi = String.Empty
-						cpt_pos_vide_prec = InStr(1, xi, "[pgn", CompareMethod.Binary)
+						texte = Right(texte, Len(texte) - positionBalise - 3 - Len(Trim(Str(numeroBalise))))
+						If texte = "[pgn" Then texte = String.Empty
+						positionBalise = InStr(1, texte, "[pgn", CompareMethod.Binary)
 					End While
-					texteNettoye = xi
+					texteNettoye = texte
 				Else
-					texteNettoye = xi
+					texteNettoye = texte
 				End If
 
 				mBloc.Text = Utilitaire.VersTableauChar(texteNettoye, 255)
 				' The position steps back one block so that the rewritten text replaces the block
 				' just read.
-				ipX.PositionBloc = ipX.PositionBloc - 1
-				ipX.EcrireBloc(mBloc)
+				ipFichier.PositionBloc = ipFichier.PositionBloc - 1
+				ipFichier.EcrireBloc(mBloc)
 			End If
 			indice += 1
 		Loop
 
 		derniereLigne = indice - 1
-		linebuffer.Text = Utilitaire.VersTableauChar(String.Empty, 255)
-		linebuffer.Column = 0
-		linebuffer.Kind = 0
-		linebuffer.PosX = 0
-		linebuffer.PosY = 0
+		blocVide.Text = Utilitaire.VersTableauChar(String.Empty, 255)
+		blocVide.Column = 0
+		blocVide.Kind = 0
+		blocVide.PosX = 0
+		blocVide.PosY = 0
 
 		' Every block from the stop point to the end is overwritten with a blank Kind 0 block.
-		For indice = indice To ipX.NombreBloc	'Marquage Fin apres calcul des vides
-			ipX.EcrireBloc(linebuffer)
+		For indice = indice To ipFichier.NombreBloc	'Marquage Fin apres calcul des vides
+			ipFichier.EcrireBloc(blocVide)
 		Next indice
 		Return derniereLigne
 	End Function
@@ -1083,23 +1075,23 @@ Public Class Impression
 
 		FileCopy(mFichierPagination, fichierLot)
 
-		Dim gstructure1 As New FichierStructure(Of BlockRecord)(fichierLot, IO.FileMode.Open, IO.FileAccess.ReadWrite)
+		Dim structureLot As New FichierStructure(Of BlockRecord)(fichierLot, IO.FileMode.Open, IO.FileAccess.ReadWrite)
 
-		mNombreBloc = NettoyerFichier(gstructure1)	'Supprime les espaces vides de fin de fichier pour ajouts manuels derrières l'édition automatisée
+		mNombreBloc = NettoyerFichier(structureLot)	'Supprime les espaces vides de fin de fichier pour ajouts manuels derrières l'édition automatisée
 		mFichierTravail.PositionBloc = 0	 'Recopie tableau sur impression normale
 		' Work blocks are appended after the whole pagination file, including the blank blocks
 		' written by NettoyerFichier.
-		gstructure1.PositionBloc = gstructure1.NombreBloc
+		structureLot.PositionBloc = structureLot.NombreBloc
 		mNombreBloc = mFichierTravail.NombreBloc
 
 		Dim lBloc As BlockRecord = New BlockRecord
 		While mFichierTravail.LireBloc(lBloc)
-			gstructure1.EcrireBloc(lBloc)
+			structureLot.EcrireBloc(lBloc)
 			mNombreBloc = mNombreBloc + 1
 		End While
 
 		mFichierTravail.Fermer()
-		gstructure1.Fermer()
+		structureLot.Fermer()
 
 		' The work file and pagination file are removed here. The lot is removed after the spooler
 		' call, since the spooler works from its own copy.
@@ -1224,7 +1216,7 @@ compte_rendu_shell_erreur:
 									  ByRef titre As String, ByRef page_depart As Integer,
 									  ByRef complement As String, ByVal ligneCommande As String, ByVal attendreFin As Boolean) As Integer
 		Dim shellpid As Integer
-		Dim lcsIncludemediaFile As String
+		Dim argumentsSpooler As String
 		Dim cmd As String
 
 		If mode = "gray_docx" Then mode = "gray_InsertionFichierDocx"
@@ -1265,9 +1257,9 @@ compte_rendu_shell_erreur:
 			If ligneCommande <> String.Empty Then	 ' cas particulier : lancement d'un docx avec un document en parametres
 				If System.IO.File.Exists(Fichier_travail) Then
 					FileCopy(Fichier_travail, chemin_princ & "\temp_pag2.lot" & instance & Trim(Str(indice)) & ".tmp")
-					lcsIncludemediaFile = Trim(instance) & " " & Trim(Str(indice)) & " " & _
+					argumentsSpooler = Trim(instance) & " " & Trim(Str(indice)) & " " & _
 					  Trim(LocalizedStrings.dj(1753414463)) & LocalizedStrings.dj(1753414439)
-					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile & ligneCommande
+					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & argumentsSpooler & ligneCommande
 					' The closing quote only closes an open one: Mono refuses an unbalanced quote that Windows ignores.
 					If (cmd.Length - cmd.Replace("""", "").Length) Mod 2 = 1 Then cmd &= """"
 					shellpid = Shell(cmd, AppWinStyle.NormalFocus, lwaitShellFinish, -1)
@@ -1298,15 +1290,15 @@ compte_rendu_shell_erreur:
 				If System.IO.File.Exists(Fichier_travail) Then
 					FileCopy(Fichier_travail, chemin_princ & "\temp_pag2.lot" & instance & Trim(Str(indice)) & ".tmp")
 
-					lcsIncludemediaFile = Trim(instance) & " " & Trim(Str(indice)) & " " & Trim(CStr(1)) & LocalizedStrings.dj(1753412754)
+					argumentsSpooler = Trim(instance) & " " & Trim(Str(indice)) & " " & Trim(CStr(1)) & LocalizedStrings.dj(1753412754)
 					If Trim(mode) = "gray_InsertionFichierDocx" Then
-						lcsIncludemediaFile = lcsIncludemediaFile & " " & complement & LocalizedStrings.dj(1753412736)
+						argumentsSpooler = argumentsSpooler & " " & complement & LocalizedStrings.dj(1753412736)
 					ElseIf Trim(mode) = "gray_imprime" Then
-						lcsIncludemediaFile = lcsIncludemediaFile & " " & complement & LocalizedStrings.dj(1753412785)
+						argumentsSpooler = argumentsSpooler & " " & complement & LocalizedStrings.dj(1753412785)
 					ElseIf Trim(mode) = "gray_GenerationHTML" Then
-						lcsIncludemediaFile = lcsIncludemediaFile & " " & complement & LocalizedStrings.dj(1753412775)
+						argumentsSpooler = argumentsSpooler & " " & complement & LocalizedStrings.dj(1753412775)
 					End If
-					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & lcsIncludemediaFile
+					cmd = """" & chemin_princ & "\spoolergfx.exe"" " & argumentsSpooler
 					' The closing quote only closes an open one: Mono refuses an unbalanced quote that Windows ignores.
 					If (cmd.Length - cmd.Replace("""", "").Length) Mod 2 = 1 Then cmd &= """"
 					shellpid = Shell(cmd, AppWinStyle.NormalFocus, lwaitShellFinish, -1)
@@ -1342,14 +1334,14 @@ compte_rendu_shell_erreur:
 		' each cell starts from a fresh block.
 		Tableau_Creation(CST_Imp_pagination.CST_IMP_Pagination_neutre, ipTableau.ListeColonne.Count, -1, 5000, CST_Imp_alignement.cst_imp_align_neutre, False, CST_imp_cadre.CST_IMP_cadre_Neutre, String.Empty)
 
-		Dim al As CST_Imp_alignement
-		Dim xmbt As TableauSimple.ColonneTableau
-		Dim Xalti As String
-		Dim st As CST_imp_Style
-		For Each xmbt In ipTableau.ListeColonne
+		Dim alignement As CST_Imp_alignement
+		Dim uneColonne As TableauSimple.ColonneTableau
+		Dim couleursEntete As String
+		Dim styleTexte As CST_imp_Style
+		For Each uneColonne In ipTableau.ListeColonne
 			Dim cadre As CST_imp_cadre
-			If xmbt.Style IsNot Nothing AndAlso xmbt.Style.Cadre.HasValue Then
-				cadre = xmbt.Style.Cadre.Value
+			If uneColonne.Style IsNot Nothing AndAlso uneColonne.Style.Cadre.HasValue Then
+				cadre = uneColonne.Style.Cadre.Value
 			Else
 				' With no explicit border, the first column header gets none and the other headers
 				' get a full frame.
@@ -1359,52 +1351,52 @@ compte_rendu_shell_erreur:
 					cadre = CST_imp_cadre.CST_IMP_cadre_Cadre_Entier
 				End If
 			End If
-			If xmbt.Style IsNot Nothing AndAlso xmbt.Style.Alignement.HasValue Then
-				al = xmbt.Style.Alignement.Value
+			If uneColonne.Style IsNot Nothing AndAlso uneColonne.Style.Alignement.HasValue Then
+				alignement = uneColonne.Style.Alignement.Value
 			Else
-				al = xmbt.AlignementDefaut
+				alignement = uneColonne.AlignementDefaut
 			End If
-			If xmbt.Style IsNot Nothing AndAlso xmbt.Style.StyleTexte.HasValue Then
-				st = xmbt.Style.StyleTexte.Value
+			If uneColonne.Style IsNot Nothing AndAlso uneColonne.Style.StyleTexte.HasValue Then
+				styleTexte = uneColonne.Style.StyleTexte.Value
 			Else
-				st = xmbt.StyleTexteDefaut
+				styleTexte = uneColonne.StyleTexteDefaut
 			End If
-			Xalti = String.Empty
-			If xmbt.Style IsNot Nothing AndAlso xmbt.Style.CouleurFond.HasValue Then
-				Xalti &= "cf" & Utilitaire.CouleurVersChaine(xmbt.Style.CouleurFond.Value)
+			couleursEntete = String.Empty
+			If uneColonne.Style IsNot Nothing AndAlso uneColonne.Style.CouleurFond.HasValue Then
+				couleursEntete &= "cf" & Utilitaire.CouleurVersChaine(uneColonne.Style.CouleurFond.Value)
 			End If
-			If xmbt.Style IsNot Nothing AndAlso xmbt.Style.CouleurTexte.HasValue Then
-				If Xalti.Length > 0 Then Xalti &= " "
-				Xalti &= "ct" & Utilitaire.CouleurVersChaine(xmbt.Style.CouleurTexte.Value)
+			If uneColonne.Style IsNot Nothing AndAlso uneColonne.Style.CouleurTexte.HasValue Then
+				If couleursEntete.Length > 0 Then couleursEntete &= " "
+				couleursEntete &= "ct" & Utilitaire.CouleurVersChaine(uneColonne.Style.CouleurTexte.Value)
 			End If
-			Tableau_titre(compteurLigne, compteurColonne, xmbt.Nom, xmbt.LargeurImpression,
+			Tableau_titre(compteurLigne, compteurColonne, uneColonne.Nom, uneColonne.LargeurImpression,
 						  CST_Imp_pagination.cst_imp_pagination_Tableau, cadre,
-						  st, al, Xalti, 0)
+						  styleTexte, alignement, couleursEntete, 0)
 			compteurColonne += 1
 		Next
 		compteurLigne = 1
 		compteurColonne = 1
 		' Cells are added column by column. The data array grows while the first column's rows are
 		' filled.
-		For Each xmbt In ipTableau.ListeColonne
+		For Each uneColonne In ipTableau.ListeColonne
 			compteurLigne = 1
-			For Each xcase As TableauSimple.CaseTableau In xmbt.ListeLigne
+			For Each uneCase As TableauSimple.CaseTableau In uneColonne.ListeLigne
 				Dim cadre As CST_imp_cadre = CST_imp_cadre.CST_IMP_Sans_Haut_Sans_Bas
 				' By default a cell keeps only its left and right borders, adding the top on the
 				' first row and the bottom on the last. An explicit cell border replaces all of
 				' this.
 				If compteurLigne = 1 Then cadre = cadre Or CST_imp_cadre.CST_IMP_cadre_haut
-				If compteurLigne = xmbt.ListeLigne.Count Then cadre = cadre Or CST_imp_cadre.CST_IMP_cadre_bas
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.Cadre.HasValue Then
-					cadre = xcase.Style.Cadre.Value
+				If compteurLigne = uneColonne.ListeLigne.Count Then cadre = cadre Or CST_imp_cadre.CST_IMP_cadre_bas
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.Cadre.HasValue Then
+					cadre = uneCase.Style.Cadre.Value
 				End If
 
 				Dim valeur As String
 				Dim formatage As String
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.FormatChaine IsNot Nothing Then
-					formatage = xcase.Style.FormatChaine
-				ElseIf Not String.IsNullOrEmpty(xmbt.FormatChaineDefaut) Then
-					formatage = xmbt.FormatChaineDefaut
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.FormatChaine IsNot Nothing Then
+					formatage = uneCase.Style.FormatChaine
+				ElseIf Not String.IsNullOrEmpty(uneColonne.FormatChaineDefaut) Then
+					formatage = uneColonne.FormatChaineDefaut
 				Else
 					' The "#" default prints whole numbers and gives an empty string for zero.
 					' Example: 3.6 gives "4" and 0 gives "".
@@ -1412,27 +1404,27 @@ compte_rendu_shell_erreur:
 				End If
 				' String cells always print their Nom. A NaN value with an empty Nom prints as
 				' empty.
-				If Not String.IsNullOrEmpty(xcase.Nom) OrElse Double.IsNaN(xcase.Valeur) Then
-					valeur = xcase.Nom
+				If Not String.IsNullOrEmpty(uneCase.Nom) OrElse Double.IsNaN(uneCase.Valeur) Then
+					valeur = uneCase.Nom
 				Else
-					valeur = xcase.Valeur.ToString(formatage)
+					valeur = uneCase.Valeur.ToString(formatage)
 				End If
 
 
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.Alignement.HasValue Then
-					al = xcase.Style.Alignement.Value
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.Alignement.HasValue Then
+					alignement = uneCase.Style.Alignement.Value
 				Else
-					al = xmbt.AlignementDefaut
+					alignement = uneColonne.AlignementDefaut
 				End If
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.StyleTexte.HasValue Then
-					st = xcase.Style.StyleTexte.Value
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.StyleTexte.HasValue Then
+					styleTexte = uneCase.Style.StyleTexte.Value
 				Else
-					st = xmbt.StyleTexteDefaut
+					styleTexte = uneColonne.StyleTexteDefaut
 				End If
 
 				Dim intituleEtStyle As String
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.CouleurFond.HasValue Then
-					intituleEtStyle = "cf" & Utilitaire.CouleurVersChaine(xcase.Style.CouleurFond.Value)
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.CouleurFond.HasValue Then
+					intituleEtStyle = "cf" & Utilitaire.CouleurVersChaine(uneCase.Style.CouleurFond.Value)
 				Else
 					Select Case ipTableau.LignesAlterness
 						Case TableauSimple.EnumTableauSimpleLignesAlternees.Alterne1
@@ -1450,12 +1442,12 @@ compte_rendu_shell_erreur:
 							intituleEtStyle = String.Empty
 					End Select
 				End If
-				If xcase.Style IsNot Nothing AndAlso xcase.Style.CouleurTexte.HasValue Then
+				If uneCase.Style IsNot Nothing AndAlso uneCase.Style.CouleurTexte.HasValue Then
 					If intituleEtStyle.Length > 0 Then intituleEtStyle &= " "
-					intituleEtStyle &= "ct" & Utilitaire.CouleurVersChaine(xcase.Style.CouleurTexte.Value)
+					intituleEtStyle &= "ct" & Utilitaire.CouleurVersChaine(uneCase.Style.CouleurTexte.Value)
 				End If
 				Tableau_Donnee(compteurLigne, compteurColonne, valeur, CST_Imp_pagination.cst_imp_pagination_Donnee_numerique,
-							   cadre, st, al, intituleEtStyle, 0, -1)
+							   cadre, styleTexte, alignement, intituleEtStyle, 0, -1)
 				compteurLigne += 1
 			Next
 			compteurColonne += 1
@@ -1553,7 +1545,7 @@ compte_rendu_shell_erreur:
 		End Property
 
 		Public Class ColonneTableau : Inherits Colonne
-			Private ReadOnly milleCase As New List(Of CaseTableau)
+			Private ReadOnly mrListeCase As New List(Of CaseTableau)
 			Private mstrNom As String = String.Empty
 			Private miLargeurImpression As Integer = 0
 			Private mstrFormatChaine As String = String.Empty
@@ -1562,7 +1554,7 @@ compte_rendu_shell_erreur:
 			Private mrStyleEntete As New StyleCase
 			Public Sub New(ipNombreLigne As Integer)
 				For i As Integer = 1 To ipNombreLigne
-					milleCase.Add(New CaseTableau)
+					mrListeCase.Add(New CaseTableau)
 				Next
 			End Sub
 			Public Sub New()
@@ -1582,7 +1574,7 @@ compte_rendu_shell_erreur:
 
 			Public ReadOnly Property ListeLigne As List(Of CaseTableau)
 				Get
-					Return milleCase
+					Return mrListeCase
 				End Get
 			End Property
 

@@ -44,7 +44,6 @@ Public Class MSChartInteractif
     End Sub
 
     Private Sub Affichage3D_SaisieCheckBox1_ActionChangementValeur(ByVal sender As Object, ByVal e As System.EventArgs) Handles Affichage3D_SaisieCheckBox1.ActionChangementValeur
-        Dim fValBooDav As Boolean = Affichage3D_SaisieCheckBox1.Valeur = "Activé"
         Me._RenduChart.Affichage3d = Affichage3D_SaisieCheckBox1.Valeur = "Activé"
     End Sub
 

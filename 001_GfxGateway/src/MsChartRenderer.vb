@@ -17,10 +17,6 @@ Partial Friend NotInheritable Class MsChartRenderer
     Private _TypeTrait As Chart.EnumTypeTrait
     Private _Transparence As Integer
     Private _CouleurDeFondGraph As Color
-    Private _CouleurDeFond As Long
-    Private _Parametre1 As Integer
-    Private _Parametre2 As Integer
-    Private _Parametre3 As Integer
     Private _InclinaisonInitiale As Integer
     Private _AffichageIntitule As Chart.EnumAffichageIntitule
     Private _LimiteRetourChariotLegende As Integer
@@ -50,7 +46,6 @@ Partial Friend NotInheritable Class MsChartRenderer
         ' 255 is fully opaque. This is the alpha Transparence applies to the palette.
         _Transparence = 255
         _CouleurDeFondGraph = Color.Empty
-        _CouleurDeFond = 0
         _InclinaisonInitiale = 0
         _positionLegende = Chart.EnumPositionLegende.HautDroite
         ' NaN means no fixed bound, so the axis scales to the data until a value is set.

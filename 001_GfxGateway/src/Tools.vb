@@ -283,7 +283,7 @@ Partial Public Class Tools
 
         ' MeasureString needs a Graphics, so a throwaway bitmap supplies one. The font is kept,
         ' because drawing must use the same font as measuring.
-        Dim _MissionSize As SizeF = _GraphicsPourDeterminerTaille.MeasureString(ipMessage, _FontePourDeterminerTaille)
+        Dim _TailleMessage As SizeF = _GraphicsPourDeterminerTaille.MeasureString(ipMessage, _FontePourDeterminerTaille)
 
         _GraphicsPourDeterminerTaille.Dispose()
         _BitmapPourDeterminerTaille.Dispose()
@@ -295,11 +295,11 @@ Partial Public Class Tools
         ' example, text measuring 120x20 gives a 20x120 image.
         Select Case ipOrientationDegre
             Case 90
-                _Rectangle = New RectangleF(0, -_MissionSize.Height, _MissionSize.Height, _MissionSize.Width)
+                _Rectangle = New RectangleF(0, -_TailleMessage.Height, _TailleMessage.Height, _TailleMessage.Width)
             Case -90
-                _Rectangle = New RectangleF(-_MissionSize.Width, 0, _MissionSize.Height, _MissionSize.Width)
+                _Rectangle = New RectangleF(-_TailleMessage.Width, 0, _TailleMessage.Height, _TailleMessage.Width)
             Case 0
-                _Rectangle = New RectangleF(0, 0, _MissionSize.Width, _MissionSize.Height)
+                _Rectangle = New RectangleF(0, 0, _TailleMessage.Width, _TailleMessage.Height)
             Case Else
                 Throw New Exception("Orientation de texte non prise en charge")
         End Select
@@ -365,13 +365,13 @@ Partial Public Class Tools
             Dim _DocumentXmlAEnvoyer = XDocument.Load(ipCheminFichierXml)
             ' The file's own declaration is replaced. XDocument.ToString omits the declaration, so
             ' it is put in front by hand.
-            _DocumentXmlAEnvoyer.Declaration = New XDeclaration(_MmgStart_, _MmgEnc_, _MmgNo_)
+            _DocumentXmlAEnvoyer.Declaration = New XDeclaration(_XmlVersion, _XmlEncodage, _XmlStandalone)
             Dim _DocumentXmlEnvoye = _DocumentXmlAEnvoyer.Declaration.ToString() & vbCrLf & _DocumentXmlAEnvoyer.ToString()
 
 
             ' 3) Appelle du WebService
             _WebClient = New TimeoutWebClient
-            _WebClient.Headers.Add(_RequestTypeKey, _MineTitleValue)
+            _WebClient.Headers.Add(_RequestTypeKey, _RequestTypeValue)
             _WebClient.Headers.Add(_ContentTypeKey, _ContentTypeValue)
 
             Dim _URL = String.Empty
@@ -439,7 +439,7 @@ Partial Public Class Tools
 
             ' 1) Chargement du fichier xml 
             Dim _DocumentXmlAEnvoyer = XDocument.Load(ipCheminFichierXml)
-            _DocumentXmlAEnvoyer.Declaration = New XDeclaration(_MmgStart_, _MmgEnc_, _MmgNo_)
+            _DocumentXmlAEnvoyer.Declaration = New XDeclaration(_XmlVersion, _XmlEncodage, _XmlStandalone)
             Dim _DocumentXmlEnvoye = _DocumentXmlAEnvoyer.Declaration.ToString() & vbCrLf & _DocumentXmlAEnvoyer.ToString()
 
 
@@ -452,7 +452,7 @@ Partial Public Class Tools
             proxy.Credentials = CredentialCache.DefaultCredentials
             _WebClient.Proxy = proxy
 
-            _WebClient.Headers.Add(_RequestTypeKey, _MineTitleValue)
+            _WebClient.Headers.Add(_RequestTypeKey, _RequestTypeValue)
             _WebClient.Headers.Add(_ContentTypeKey, _ContentTypeValue)
 
             Dim _URL = String.Empty

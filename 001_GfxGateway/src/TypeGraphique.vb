@@ -1,19 +1,19 @@
 <System.Runtime.InteropServices.ComVisibleAttribute(False)>
 Public Class TypeGraphique
-    Private _TypeGraph1 As Chart.EnumChartType
-    Private _Intitule1 As String
+    Private _TypeGraph As Chart.EnumChartType
+    Private _Intitule As String
 
-    Public Sub New(ipTypeGraph1 As Chart.EnumChartType, Intitule1 As String)
-        Me._TypeGraph1 = ipTypeGraph1
-        Me._Intitule1 = Intitule1
+    Public Sub New(ipTypeGraph As Chart.EnumChartType, ipIntitule As String)
+        Me._TypeGraph = ipTypeGraph
+        Me._Intitule = ipIntitule
     End Sub
 
     Public Property ChartType() As Chart.EnumChartType
         Get
-            Return Me._TypeGraph1
+            Return Me._TypeGraph
         End Get
         Set(ByVal value As Chart.EnumChartType)
-            Me._TypeGraph1 = value
+            Me._TypeGraph = value
         End Set
     End Property
 
@@ -22,7 +22,7 @@ Public Class TypeGraphique
     ''' the label.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return Me._Intitule1
+        Return Me._Intitule
 
     End Function
 

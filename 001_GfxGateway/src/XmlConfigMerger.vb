@@ -9,8 +9,8 @@ Friend Class XmlConfigMerger
     Private ReadOnly _ElémentsNPartageantPasLeurNom As Specialized.StringCollection
 
     Public Sub New(
-        ByVal cheminDocumentModèleMned As String,
-        ByVal cheminDocumentRacine As String,
+        ByVal cheminDocumentBase As String,
+        ByVal cheminFichierXsd As String,
         cheminModèleMaster As String,
         ByVal NomDocumentRésultat As String,
         ByVal elémentsNPartageantPasLeurNom As Specialized.StringCollection,
@@ -28,7 +28,7 @@ Friend Class XmlConfigMerger
         ' name, which Merge fills.
         _DocumentRacine = New XDocument(documentDéclaration, New XElement(_DocumentModèle.Root.Name))
 
-        _DocumentBase = XDocument.Load(cheminDocumentModèleMned)
+        _DocumentBase = XDocument.Load(cheminDocumentBase)
         _BalisageNouvellesSections = balisageNouvellesSections
         _CheminDocumentRacine = NomDocumentRésultat
         _ElémentsNPartageantPasLeurNom = elémentsNPartageantPasLeurNom

@@ -17,7 +17,7 @@ Public Class ImpressionTests
         Public PosY As Integer
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)> Public FontName() As Char
         Public Alignment As Short
-        Public Style2 As Short
+        Public Style As Short
         Public Border As Short
         Public FontSize As Single
         Public Column As Short
@@ -196,7 +196,7 @@ Public Class ImpressionTests
         Dim _Cases = _Blocs.Where(Function(b) b.Kind = 3).ToList()
         Assert.Equal({"Salon", (25.5).ToString("0.00"), "Cuisine", (0.0).ToString("0.00")}, _Cases.Select(Function(b) Texte(b.Text)).ToArray())
         Assert.Equal({"TITLE", "TITLE", "cf#f5f5f5 ctrgb(1,2,3)", "cf#f5f5f5"}, _Cases.Select(Function(b) Texte(b.FontName)).ToArray())
-        Assert.Equal({0S, 1S, 0S, 1S}, _Cases.Select(Function(b) b.Style2).ToArray())
+        Assert.Equal({0S, 1S, 0S, 1S}, _Cases.Select(Function(b) b.Style).ToArray())
         Assert.Equal({CShort(Impression.CST_imp_cadre.CST_IMP_Cadre_Sans_Bas), CShort(Impression.CST_imp_cadre.CST_IMP_Cadre_Sans_Haut)}, _Cases.Where(Function(b) b.Column = 1).Select(Function(b) b.Border).ToArray())
     End Sub
 
