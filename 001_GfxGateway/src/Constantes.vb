@@ -7,5 +7,5 @@ Friend Module Constantes
     ''' <summary>Propriété personnalisée d'un point : part de secteur détachée.</summary>
     Public Const cEstExplose As String = "Exploded=True"
     ''' <summary>Propriété personnalisée des séries de barres rondes empilées.</summary>
-    Public Const cPlatSeries As String = "DrawingStyle=Cylinder"
+    Public Const cSeriesCylindre As String = "DrawingStyle=Cylinder"
 End Module

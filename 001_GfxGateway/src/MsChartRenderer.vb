@@ -638,7 +638,7 @@ Partial Friend NotInheritable Class MsChartRenderer
         End Get
         Set(ByVal Value As Chart.EnumChartType)
             _typeGraph = Value
-            ' The value is cleared here so that only the stacked bar types below set cPlatSeries.
+            ' The value is cleared here so that only the stacked bar types below set cSeriesCylindre.
             ' Every other type builds its series with no custom property string.
             _CustomProperty = Nothing
             Dim ca As System.Windows.Forms.DataVisualization.Charting.ChartArea
@@ -721,21 +721,21 @@ Partial Friend NotInheritable Class MsChartRenderer
                 Case Chart.EnumChartType.BarreRondEmpileHorizontal2d
                     Affichage3d = False
                     s = System.Windows.Forms.DataVisualization.Charting.SeriesChartType.StackedBar
-                    _CustomProperty = Constantes.cPlatSeries
+                    _CustomProperty = Constantes.cSeriesCylindre
                 Case Chart.EnumChartType.BarreRondEmpileHorizontal3d
                     Affichage3d = True
 
                     s = System.Windows.Forms.DataVisualization.Charting.SeriesChartType.StackedBar
-                    _CustomProperty = Constantes.cPlatSeries
+                    _CustomProperty = Constantes.cSeriesCylindre
 
                 Case Chart.EnumChartType.BarreRondEmpileHorizontal2d100
                     Affichage3d = False
                     s = System.Windows.Forms.DataVisualization.Charting.SeriesChartType.StackedBar100
-                    _CustomProperty = Constantes.cPlatSeries
+                    _CustomProperty = Constantes.cSeriesCylindre
                 Case Chart.EnumChartType.BarreRondEmpileHorizontal3d100
                     Affichage3d = True
                     s = System.Windows.Forms.DataVisualization.Charting.SeriesChartType.StackedBar100
-                    _CustomProperty = Constantes.cPlatSeries
+                    _CustomProperty = Constantes.cSeriesCylindre
                 Case Chart.EnumChartType.BarreEmpileVertical3d
                     Affichage3d = True
 
