@@ -47,28 +47,28 @@ namespace BeldaTia
                 if (!Fichier.EndsWith(".zip"))
                 {
                     fsIn = File.OpenRead(Fichier);
-                    long Lfsin = fsIn.Length;
-                    int Entier = 0;
+                    long longueurFichier = fsIn.Length;
+                    int nbOctets = 0;
                     // The buffer is the smaller of the file length and 64 KiB: a 10,000-byte file
                     // gets a 10,000-byte buffer, a 1 MB file is copied in 64 KiB blocks. A 0-byte
                     // file gets an empty buffer, Read returns 0 and the loop ends at once.
-                    if (Lfsin > 65536)
+                    if (longueurFichier > 65536)
                     {
-                        Entier = 65536;
+                        nbOctets = 65536;
                     }
                     else
                     {
-                        Entier = Convert.ToInt32(Lfsin);
+                        nbOctets = Convert.ToInt32(longueurFichier);
                     }
-                    byte[] buffer = new byte[Entier];
+                    byte[] buffer = new byte[nbOctets];
                     while (true)
                     {
-                        Entier = fsIn.Read(buffer, 0, buffer.Length);
-                        if (Entier <= 0)
+                        nbOctets = fsIn.Read(buffer, 0, buffer.Length);
+                        if (nbOctets <= 0)
                         {
                             break;
                         }
-                        zipStream.Write(buffer, 0, Entier);
+                        zipStream.Write(buffer, 0, nbOctets);
                     }
                     fsIn.Close();
                 }
@@ -160,17 +160,17 @@ namespace BeldaTia
                             }
                         }
 
-                        int Entier = 0;
+                        int nbOctets = 0;
                         // The entry is read until its end in 64 KiB blocks: its announced length
                         // may be unknown or 0 when its sizes follow its data.
                         byte[] data = new byte[65536];
 
                         while (true)
                         {
-                            Entier = s.Read(data, 0, data.Length);
-                            if (Entier > 0)
+                            nbOctets = s.Read(data, 0, data.Length);
+                            if (nbOctets > 0)
                             {
-                                streamWriter.Write(data, 0, Entier);
+                                streamWriter.Write(data, 0, nbOctets);
                             }
                             else
                             {

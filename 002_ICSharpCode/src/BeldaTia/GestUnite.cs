@@ -22,8 +22,7 @@ namespace BeldaTia
       // Inexistante. A null text throws ArgumentNullException.
       if (Enum.IsDefined(typeof(CstUnite), ipUniteTexte1))
       {
-        CstUnite unite = (CstUnite)Enum.Parse(typeof(CstUnite), ipUniteTexte1);
-        return unite;
+        return (CstUnite)Enum.Parse(typeof(CstUnite), ipUniteTexte1);
       }
       return CstUnite.Inexistante;
     }

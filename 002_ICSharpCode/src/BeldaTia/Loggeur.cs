@@ -477,8 +477,8 @@ namespace BeldaTia
 
         private static void NotifierErr(Exception ex, string ipNomMethode)
         {
-            string rsumerException = RecupererTexteException(ex, ipNomMethode);
-            NotifierTexteMultilignes(rsumerException);
+            string resumeException = RecupererTexteException(ex, ipNomMethode);
+            NotifierTexteMultilignes(resumeException);
         }
 
         private static void NotifierTexteMultilignes(string ipMessage)

@@ -100,20 +100,20 @@ namespace BeldaTia
         /// <returns>Texte formaté de la valeur de l'unité de mesure.</returns>
         public string FormateValeur(double? ipValeur, bool ipInclureUnite)
         {
-            string vlResultat;
+            string vResultat;
 
-            // Every path assigns vlResultat exactly once before the single return.
+            // Every path assigns vResultat exactly once before the single return.
             if (ipValeur != null)
             {
                 if (ipInclureUnite)
                 {
                     // The cast is reached only after the null check above, so it cannot throw for
                     // a missing value.
-                    double vl = (double)ipValeur;
+                    double vValeur = (double)ipValeur;
                     // The value reaches Utilitaire as text from the parameterless ToString, which
                     // uses the current culture. The format, both unit labels and the zero text are
                     // passed alongside so it can pick the label and handle zero.
-                    vlResultat = Utilitaire.FormateValeur(vl.ToString(), this.Format, this.TexteUniteSingulier,
+                    vResultat = Utilitaire.FormateValeur(vValeur.ToString(), this.Format, this.TexteUniteSingulier,
                         this.TexteUnitePluriel,
                         this.TexteSi0);
                 }
@@ -122,17 +122,17 @@ namespace BeldaTia
                     // Without the unit, only the number format is applied, in the current culture.
                     // TexteSi0 and the labels play no part here, so 0 is shown as a formatted
                     // number. A null or empty format gives the general numeric format.
-                    vlResultat = ((double)ipValeur).ToString(this.Format);
+                    vResultat = ((double)ipValeur).ToString(this.Format);
                 }
             }
             else
             {
                 // A missing value returns TexteNull whatever ipInclureUnite says, so the unit
                 // label never appears next to it.
-                vlResultat = this.TexteNull;
+                vResultat = this.TexteNull;
             }
 
-            return vlResultat;
+            return vResultat;
         }
     }
 

@@ -1618,19 +1618,19 @@ namespace BeldaTia
 		/// <returns>si toutes les valeurs sont renseignées</returns>
 		public static bool VerifierPresenceTouteValeur(IEnumerable<object> listeValeur)
 		{
-			bool vTousControlesSansBindingSource = true;
-			foreach (object vControl in listeValeur)
+			bool vToutesValeursPresentes = true;
+			foreach (object vValeur in listeValeur)
 			{
 				// An element counts as present only when it is non-null and its ToString is not
 				// empty. The first failure stops the loop.
-				vTousControlesSansBindingSource = vTousControlesSansBindingSource && vControl != null && vControl.ToString().Length > 0;
-				if (!vTousControlesSansBindingSource)
+				vToutesValeursPresentes = vToutesValeursPresentes && vValeur != null && vValeur.ToString().Length > 0;
+				if (!vToutesValeursPresentes)
 				{
 					break;
 				}
 			}
 
-			return vTousControlesSansBindingSource;
+			return vToutesValeursPresentes;
 		}
 
 		#endregion méthodes de progamation avec interface
@@ -1649,13 +1649,13 @@ namespace BeldaTia
 			{
 				if (File.Exists(ipCheminFichier))
 				{
-					FileVersionInfo vIfvCkFichier = FileVersionInfo.GetVersionInfo(ipCheminFichier);
-					if (vIfvCkFichier != null)
+					FileVersionInfo vInfoVersion = FileVersionInfo.GetVersionInfo(ipCheminFichier);
+					if (vInfoVersion != null)
 					{
 						// new Version throws on FileVersion strings that are not purely numeric,
 						// for example "1.0 (build)". A null FileVersion also throws, and the catch
 						// reports Indeterminable.
-						Version newversion = new Version(vIfvCkFichier.FileVersion);
+						Version newversion = new Version(vInfoVersion.FileVersion);
 						if (newversion >= new Version(ipVersionTest))
 						{
 							vRetour = EnumStatutVersionFichier.Ok;

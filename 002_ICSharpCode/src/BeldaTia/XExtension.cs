@@ -20,7 +20,7 @@ namespace BeldaTia
                 "Tentative d'ulilisation de la méthode d'extension XPathRecupererChemin " +
                 "avec une instance XElement null");
 
-            Func<XElement, string> eImplementation = e =>
+            Func<XElement, string> segmentChemin = e =>
             {
                 int lIndexPosition = e.IndexPosition();
                 string nom = e.Name.LocalName;
@@ -33,9 +33,9 @@ namespace BeldaTia
             // root.
             return
                 string.Concat(
-                    ipXElement.Ancestors().Select(x => eImplementation(x)).Reverse().ToArray())
+                    ipXElement.Ancestors().Select(x => segmentChemin(x)).Reverse().ToArray())
                 +
-                eImplementation(ipXElement);
+                segmentChemin(ipXElement);
         }
 
         /// <summary>
